@@ -1,0 +1,13 @@
+Namespace test1
+Public Class CustomerList
+    Inherits System.Web.UI.Page
+    Dim users() As String
+
+    ''' <summary>
+    ''' Nothing is loaded here, and this code never fills GridView1.
+    ''' </summary>
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    End Sub
+
+End Class
+End Namespace

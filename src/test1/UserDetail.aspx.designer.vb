@@ -1,0 +1,17 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace test1
+Partial Public Class UserDetail
+
+    '''<summary>
+    '''users control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents users As Global.System.Web.UI.WebControls.Repeater
+End Class
+End Namespace

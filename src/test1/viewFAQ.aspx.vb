@@ -1,0 +1,26 @@
+Imports System.Data.SqlClient
+Imports System.Configuration
+
+Namespace test1
+Public Class viewFAQ
+    Inherits System.Web.UI.Page
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim Question As String = Request.QueryString("question")
+        Dim Sdr As SqlDataReader
+        Dim DBconnection As New SqlConnection(ConfigurationManager.ConnectionStrings("DefaultConnection").ConnectionString)
+        Dim cmd As New SqlCommand
+        DBconnection.Open()
+        cmd.Connection = DBconnection
+        cmd.CommandText = "Select * from FAQ where question=@question"
+        ' A missing question parameter becomes an empty string, so only rows with an empty
+        ' question can match.
+        cmd.Parameters.AddWithValue("@question", If(Question, String.Empty))
+        Sdr = cmd.ExecuteReader
+        ' The open reader is bound directly, so rows are read during DataBind.
+        Repeater1.DataSource = Sdr
+        Repeater1.DataBind()
+
+    End Sub
+End Class
+End Namespace
