@@ -50,7 +50,7 @@ internal sealed class _SmallBasicProgram
             if (!Primitive.ConvertToBoolean((i <= Array.GetItemCount(folders)))) {
                 break;
             }
-            folders1 = Primitive.SetArrayValue(LDFile.GetFolder(Primitive.GetArrayValue(folders, i)) + (Primitive)"\\" + File.GetFiles(Primitive.GetArrayValue(folders, i)), folders1, i);
+            folders1 = Primitive.SetArrayValue(Primitive.GetArrayValue(File.GetFiles(Primitive.GetArrayValue(folders, i)), (Primitive)1d), folders1, i);
             TextWindow.WriteLine(Primitive.GetArrayValue(folders, i));
             i += (Primitive)1d;
         }

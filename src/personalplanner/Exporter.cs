@@ -22,21 +22,21 @@ namespace personalplanner
 				tmp = "<html><head><title> Personal Planner </title></head><body>";
 			//If lifetime
 				if( (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(false)) && (ObjectivesManagers_collection[i].Year.Equals(false))){
-					tmp = String.Format("<h1>Lifetime: </h1>");
+					tmp += String.Format("<h1>Lifetime: </h1>");
 				}
 			//If day
 				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(true) ) && (ObjectivesManagers_collection[i].Month.Equals(true) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
-					tmp = String.Format("<h3>Day: ")+ObjectivesManagers_collection[i].Date.ToLongDateString()+"</h3>";
+					tmp += String.Format("<h3>Day: ")+ObjectivesManagers_collection[i].Date.ToLongDateString()+"</h3>";
 				}		
 			//If month
 				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(true) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
 					// The month heading shows the numeric month, not its name, followed by the
 					// year.
-					tmp = String.Format("<h2>Month: ")+ObjectivesManagers_collection[i].Date.Month.ToString()+" "+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h2>";		
+					tmp += String.Format("<h2>Month: ")+ObjectivesManagers_collection[i].Date.Month.ToString()+" "+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h2>";		
 				}		
 			//If year
 				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(false) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
-					tmp = String.Format("<h1>Year: ")+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h1>";		
+					tmp += String.Format("<h1>Year: ")+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h1>";		
 				}
 				// The objective list is written for every group, including groups outside the
 				// range or groups that match no heading.

@@ -1536,7 +1536,7 @@ namespace wsprlinux
 		
 			// --form-string sends call and grid literally, so a leading '@' or '<' in them is not
 			// treated as a file reference. Only the allmept field attaches the file.
-			proc_curl.StartInfo.Arguments = "-m 8" + " -F " + quoteArgument("allmept=@" + wsprdsumfile) + " --form-string " + quoteArgument("call=" + info.callsign) + " --form-string " + quoteArgument("grid=" + info.qthloc) + " http://wsprnet.org/meptspots.php";
+			proc_curl.StartInfo.Arguments = "-m 8" + " -F " + quoteArgument("allmept=@" + wsprdsumfile) + " --form-string " + quoteArgument("call=" + info.callsign) + " --form-string " + quoteArgument("grid=" + info.qthloc) + " " + Properties.Settings.Default.SpotSite + "/meptspots.php";
 			bool curlRunning = proc_curl.Start();
 			Console.WriteLine ("hochladen gestartet");
 		

@@ -241,8 +241,8 @@ namespace wsprlinux{
 
             // Two requests per callsign, one by transmitting call and one by reporter, both for
             // all bands; the band filter is applied later in the queries.
-            pollWspr(call, spotnumber,"http://wsprnet.org/olddb?mode=html&band=all&limit="+ spotnumber + "&findcall=" + call + "&sort=date");
-            pollWspr(call, spotnumber,"http://wsprnet.org/olddb?mode=html&band=all&limit="+ spotnumber + "&findreporter=" + call + "&sort=date");
+            pollWspr(call, spotnumber,Properties.Settings.Default.SpotSite + "/olddb?mode=html&band=all&limit="+ spotnumber + "&findcall=" + call + "&sort=date");
+            pollWspr(call, spotnumber,Properties.Settings.Default.SpotSite + "/olddb?mode=html&band=all&limit="+ spotnumber + "&findreporter=" + call + "&sort=date");
         }
 
         //----------------------------------------------------
@@ -335,8 +335,7 @@ namespace wsprlinux{
             {
                 // Committed even on failure, so rows written before a bad value stay stored while
                 // the rest of that page is skipped.
-                sql.Commit();
-                sql.close();
+                if (x != null) { sql.Commit(); sql.close(); } // a failed download opened nothing
                 Console.WriteLine("pollwspr1: " + e.ToString());
                 return (false);
             }

@@ -12,5 +12,14 @@ namespace wsprlinux.Properties {
                 return defaultInstance;
             }
         }
+        
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("http://wsprnet.org")]
+        public string SpotSite {
+            get {
+                return ((string)(this["SpotSite"]));
+            }
+        }
     }
 }

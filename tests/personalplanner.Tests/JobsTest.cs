@@ -1,0 +1,76 @@
+// One test for each job of the goal-planner library that the first commit's tests leave out.
+// Zip and URLReader join paths with backslashes: run with MONO_IOMAP=all.
+using System;
+using System.IO;
+using System.Windows.Forms;
+using ICSharpCode.SharpZipLib.Zip;
+using NUnit.Framework;
+
+namespace personalplanner
+{
+	[TestFixture]
+	public class JobsTest
+	{
+		[Test]
+		public void EncDecRoundTrip()
+		{
+			string cipher = EncDec.Encrypt("Get some sun", "secret");
+			Assert.AreNotEqual("Get some sun", cipher);
+			Assert.AreEqual("Get some sun", EncDec.Decrypt(cipher, "secret"));
+		}
+
+		[Test]
+		public void ZipIsReadableBySharpZipLib()
+		{
+			string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+			Directory.CreateDirectory(dir);
+			string file = Path.Combine(dir, "goals.txt");
+			File.WriteAllText(file, "Get some sun");
+			try
+			{
+				Assert.IsTrue(new Zip(file).Compression(9, file, ".zip"));
+				using (ZipFile zip = new ZipFile(Path.Combine(dir, "goals.zip")))
+				using (StreamReader reader = new StreamReader(zip.GetInputStream(zip.GetEntry("goals.txt"))))
+					Assert.AreEqual("Get some sun", reader.ReadToEnd());
+			}
+			finally
+			{
+				Directory.Delete(dir, true);
+			}
+		}
+
+		[Test]
+		public void UrlWrittenIsRead()
+		{
+			// The shortcut goes beside the running program (the test host here): remove it after.
+			URLReader.WriteBuyUrl("http://planner.example/buy");
+			try
+			{
+				Assert.AreEqual("http://planner.example/buy", URLReader.GetUrl("BUYLNK"));
+			}
+			finally
+			{
+				File.Delete(Path.Combine(Application.StartupPath, "buy.url"));
+			}
+		}
+
+		[Test]
+		public void PasswordCheck()
+		{
+			Password p = new Password();
+			p.SetInitialPassword("gigi");
+			Assert.IsTrue(p.CheckPassword(p.PasswordHash, "gigi"));
+			Assert.IsFalse(p.CheckPassword(p.PasswordHash, "Gigi"));
+		}
+
+		[Test]
+		public void RegSettingsValuesAndTrialDate()
+		{
+			RegSettings.CreateRegEntries();
+			Assert.IsTrue(RegSettings.IsConfirmExit());
+			RegSettings.SetConfirmExit(false);
+			Assert.IsFalse(RegSettings.IsConfirmExit());
+			Assert.AreEqual(DateTime.Today, RegSettings.GetTrialDate());
+		}
+	}
+}

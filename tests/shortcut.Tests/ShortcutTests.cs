@@ -1,0 +1,86 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using LitDev;
+using Microsoft.SmallBasic.Library;
+using NUnit.Framework;
+using SBArray = Microsoft.SmallBasic.Library.Array;
+
+namespace shortcut.Tests
+{
+    // The window needs a display: run under xvfb-run when DISPLAY is unset.
+    public class ShortcutTests
+    {
+        const string Menu = "Microsoft/Windows/Start Menu/Programs/";
+
+        // S1: shortcuts from the machine-wide menu, the per-user menu and a per-user subfolder.
+        [Test]
+        public void ApplyCopiesEachShortcutWithItsIconAndCountsThem()
+        {
+            string dir = Path.Combine(TestContext.CurrentContext.WorkDirectory, "S1");
+            if (Directory.Exists(dir)) Directory.Delete(dir, true);
+            Directory.CreateDirectory(dir);
+            Directory.SetCurrentDirectory(dir);
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(dir, "AppData"));
+            foreach (string d in new[] { "C:/ProgramData/" + Menu, "AppData/" + Menu + "Games", "D:/materialos/icons", "D:/materialos/new_shortcuts" })
+                Directory.CreateDirectory(d);
+            LDShell.ShellLinkSet("C:/ProgramData/" + Menu + "Editor.lnk", "C:\\Tools\\editor.exe", "-n", "C:\\Tools", "Edit", "C:\\Tools\\editor.exe,0", "", "1");
+            LDShell.ShellLinkSet("AppData/" + Menu + "Browser.lnk", "C:\\Tools\\browser.exe", "", "C:\\Tools", "", "C:\\Tools\\browser.exe,0", "", "1");
+            LDShell.ShellLinkSet("AppData/" + Menu + "Games/Chess.lnk", "C:\\Games\\chess.exe", "", "C:\\Games", "", "", "", "1");
+            System.IO.File.WriteAllText("D:/materialos/icons/editor.ico", "");
+            System.IO.File.WriteAllText("D:/materialos/icons/chess.ico", "");
+
+            new Thread(_SmallBasicProgram._Main) { IsBackground = true }.Start();
+            Form form = null;
+            TextBox log = null;
+            for (int n = 0; n < 300 && log?.Text != "Click 'apply' to start!"; n++)
+            {
+                Thread.Sleep(100);
+                form = Application.OpenForms.Cast<Form>().FirstOrDefault();
+                log = (TextBox)form?.Invoke((Func<TextBox>)(() => form.Controls.OfType<TextBox>().FirstOrDefault()));
+            }
+            Assert.That(form, Is.Not.Null, "no window: run under xvfb-run when DISPLAY is unset");
+            Assert.That(form.Text, Is.EqualTo("Apply MaterialOS"));
+
+            form.Invoke((Action)(() => form.Controls.OfType<Button>().Single().PerformClick()));
+            string text = (string)form.Invoke((Func<string>)(() => log.Text));
+            form.Invoke((Action)form.Close);
+
+            Assert.That(text.Split('\n').Skip(1), Is.EqualTo(new[] {
+                "Applied icon for Editor", "Keeping default icon for Browser", "Applied icon for Chess", "Finished (3) objects" }));
+            string output = "D:/materialos/new_shortcuts/";
+            Assert.That((string)LDShell.ShellLinkGet(output + "Editor.lnk", "Icon"), Is.EqualTo("D:\\materialos\\icons\\editor.ico"));
+            Assert.That((string)LDShell.ShellLinkGet(output + "Editor.lnk", "Args"), Is.EqualTo("-n"));
+            Assert.That((string)LDShell.ShellLinkGet(output + "Browser.lnk", "Icon"), Is.EqualTo("C:\\Tools\\browser.exe,0"));
+            Assert.That((string)LDShell.ShellLinkGet(output + "Chess.lnk", "Icon"), Is.EqualTo("D:\\materialos\\icons\\chess.ico"));
+            Assert.That((string)LDShell.ShellLinkGet(output + "Chess.lnk", "Target"), Is.EqualTo("C:\\Games\\chess.exe"));
+        }
+
+        // The loops run i from 1 to the item count; array values are paths full of backslashes.
+        [Test]
+        public void ArraysAreOneBasedAndKeepTheirValues()
+        {
+            Primitive list = Primitive.SetArrayValue("C:\\a;b=c", new Primitive(), (Primitive)1d);
+            list = Primitive.SetArrayValue("D:\\x\\", list, (Primitive)2d);
+            Assert.That((string)SBArray.GetItemCount(list), Is.EqualTo("2"));
+            Assert.That((string)Primitive.GetArrayValue(list, (Primitive)1d), Is.EqualTo("C:\\a;b=c"));
+            Assert.That((string)Primitive.GetArrayValue(list, (Primitive)2d), Is.EqualTo("D:\\x\\"));
+            Assert.That((string)Primitive.GetArrayValue(list, (Primitive)0d), Is.Empty);
+            Assert.That((string)SBArray.GetItemCount(new Primitive()), Is.EqualTo("0"));
+        }
+
+        // + adds numbers (the counter) and joins text (the log); <= ends the loops.
+        [Test]
+        public void PlusAddsNumbersAndJoinsText()
+        {
+            Primitive counter = (Primitive)2d + (Primitive)1d;
+            Assert.That((string)counter, Is.EqualTo("3"));
+            Assert.That((string)((Primitive)"Finished (" + counter + (Primitive)") objects"), Is.EqualTo("Finished (3) objects"));
+            Assert.That((string)((Primitive)"D:\\icons\\" + (Primitive)"7" + (Primitive)".ico"), Is.EqualTo("D:\\icons\\7.ico"));
+            Assert.That(Primitive.ConvertToBoolean(counter <= (Primitive)3d), Is.True);
+            Assert.That(Primitive.ConvertToBoolean(counter <= (Primitive)2d), Is.False);
+        }
+    }
+}
