@@ -16,7 +16,7 @@ Public Class _Default
         If User.IsInRole("admin") Then
             Response.Redirect("admin/default.aspx")
 
-        ElseIf User.IsInRole("techician") Then
+        ElseIf User.IsInRole("technician") Then
             Response.Redirect("technician/default.aspx")
 
         ElseIf User.IsInRole("customer") Then

@@ -5,6 +5,7 @@
  * dBm, audio offset in Hz), starting 1 s into the recording. wsprsim -c gives each message's 162
  * channel symbols; tone = 1500 + offset + (symbol - 1.5) * 12000/8192 Hz, 8192 samples a symbol at
  * 12 kHz. The signal is dBm - 50 dB above the noise in 2500 Hz (37 dBm gives -13 dB).
+ * With ARECORD_NOWAIT set (tests) it writes the whole file at once.
  */
 using System;
 using System.Collections.Generic;
@@ -47,6 +48,7 @@ class ARecord
         var phase = new double[stations.Count];
         var rnd = new Random();
         var start = DateTime.UtcNow;
+        bool now = Environment.GetEnvironmentVariable("ARECORD_NOWAIT") != null; // for tests: no real-time pacing
         using (var fs = new FileStream(file, FileMode.Create, FileAccess.Write, FileShare.ReadWrite))
         using (var w = new BinaryWriter(fs))
         {
@@ -58,7 +60,7 @@ class ARecord
             long n = 0;
             while (n < total)
             {
-                long due = Math.Min(total, (long)((DateTime.UtcNow - start).TotalSeconds * rate));
+                long due = now ? total : Math.Min(total, (long)((DateTime.UtcNow - start).TotalSeconds * rate));
                 for (; n < due; n++)
                 {
                     double u1 = 1.0 - rnd.NextDouble(), u2 = rnd.NextDouble();

@@ -81,7 +81,8 @@ namespace ddsboard
 				Log("bad CRC on frame '" + (char)p[0] + "', not confirmed");
 				return true;
 			}
-			Handle(p);
+			try { Handle(p); }
+			catch (IndexOutOfRangeException) { Log("frame '" + (char)p[0] + "' too short"); }
 			return true;
 		}
 

@@ -1,9 +1,10 @@
 /*
  * Stand-in for the spectrum program fft that the radio program starts in its working folder as
  * fft <file.wav> at the start of each recording. It follows the growing 16-bit mono 12 kHz wav and,
- * beside it, writes dline.out (12001 big-endian 16-bit values, index 2*f for f Hz: the power of
- * the last 2 s in 100ths of a dB) whenever the previous one has been taken, first the all-10000
- * separator line of a new period, and maxlevel.out (one byte, peak of the last second / 256).
+ * beside it, writes dline.out (12001 big-endian 16-bit values, index 2*f for f Hz: the level of
+ * the last 2 s in 100ths of a dB, 0 dB = amplitude 14) whenever the previous one has been taken,
+ * first the all-10000 separator line of a new period, and maxlevel.out (one byte, peak of the
+ * last second / 256).
  * It ends when the recording is complete or stops growing.
  */
 using System;
@@ -48,7 +49,7 @@ class Fft
             for (int k = 0; k < values.Length; k++)
             {
                 double p = X[k].Magnitude * 2 / N;
-                double db = 20 * Math.Log10(Math.Max(p, 1e-3));
+                double db = 20 * Math.Log10(Math.Max(p, 1e-3)) - 23; // the stand-in's noise near 700
                 values[k] = (int)Math.Max(0, Math.Min(65535, db * 100));
             }
             Put(line, values);

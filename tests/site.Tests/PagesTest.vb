@@ -7,8 +7,8 @@ Imports NUnit.Framework
 <TestFixture>
 Public Class PagesTest
     Const Pwd As String = "Pass#word1"
-    Const AdminUser As String = "admin", AdminPwd As String = "Admin#2024"
-    Const TechUser As String = "technician", TechPwd As String = "Tech#2024"
+    Const AdminUser As String = "admin", AdminPwd As String = "Admin123"
+    Const TechUser As String = "tech", TechPwd As String = "Tech123"
 
     Private Shared Function Unique(prefix As String) As String
         Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
@@ -28,7 +28,7 @@ Public Class PagesTest
         b.Open("/Register.aspx")
         b.Click("StepNextButtonButton", "UserName", name, "Password", Pwd, "ConfirmPassword", Pwd,
                 "Email", name & "@example.com", "Question", "q", "Answer", "a")
-        b.Click("ContinueButton")
+        b.Click("ContinueButtonButton")
         If profile Then b.Click("btnSave", "txtFname", "F" & name, "txtLname", "L" & name, "txtAddress", "1 Road", "txtPhone", "555")
         Return b
     End Function
@@ -93,6 +93,9 @@ Public Class PagesTest
         Dim name As String = Nothing
         Dim b = NewCustomer(name)
         StringAssert.Contains("Update Profile success", b.Html)
+        ' a second profile for the same user is refused with the database's message
+        StringAssert.DoesNotContain("success", b.Click("btnSave", "txtFname", "X"))
+        StringAssert.Contains("UNIQUE", b.Html)
         b.Open("UserDetail.aspx")
         StringAssert.Contains("1 Road", Row(b, "L" & name))
     End Sub
@@ -184,6 +187,7 @@ Public Class PagesTest
         StringAssert.DoesNotContain(solution, s.Open("ManageFAQ.aspx"))
         Dim question = Unique("q")
         StringAssert.Contains("FAQ add success", AddFaq(s, question, solution))
+        s.Open("ManageFAQ.aspx")
         StringAssert.Contains(solution, Row(s, question))
     End Sub
 
@@ -195,7 +199,8 @@ Public Class PagesTest
         Dim before = Row(s, question)
         Command(s, "GridView1", question, "Edit")
         Dim box = Regex.Match(s.Html, "name=""([^""]*)""[^>]*value=""old""|value=""old""[^>]*name=""([^""]*)""")
-        Command(s, "GridView1", question, "Update", box.Groups(1).Value & box.Groups(2).Value, "new")
+        Dim update = Regex.Match(Row(s, question), "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)").Groups(1).Value
+        s.PostBack(update, "", {box.Groups(1).Value & box.Groups(2).Value, "new"})
         Dim after = Row(s, question)
         StringAssert.Contains("new", after)
         Assert.AreNotEqual(Regex.Replace(before, "old", "new"), after)
@@ -206,9 +211,8 @@ Public Class PagesTest
         Dim b = NewCustomer(name)
         b.Open("RegisterProduct.aspx")
         StringAssert.Contains("register product success", b.Click("btnRegister", "Model", "M1", "txtSNumber", serial))
-        b.Open("RegisterProduct.aspx")
-        StringAssert.DoesNotContain("success", b.Click("btnRegister", "Model", "M1", "txtSNumber", serial))
-        StringAssert.Contains("UNIQUE", b.Html)
+        b.Open("RegisterProductList.aspx")
+        StringAssert.Contains("M1", Row(b, serial))
     End Sub
 
     <Test> Public Sub W15_OwnProducts()

@@ -7,7 +7,7 @@ Imports System.Text.RegularExpressions
 ' Drives the served site as a browser does: GET, post the form back (__VIEWSTATE,
 ' __EVENTVALIDATION), follows redirects, keeps the forms cookie.
 Public Class SiteBrowser
-    Public Shared ReadOnly Root As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8080/")
+    Public Shared ReadOnly Root As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8090/")
     Private ReadOnly cookies As New CookieContainer()
     Public Url As String = Root
     Public Html As String = ""

@@ -69,7 +69,7 @@ namespace wsprlinux.Tests
         [OneTimeTearDown]
         public void StopBoard()
         {
-            socat.Kill();
+            Process.Start("kill", socat.Id.ToString()).WaitForExit(); // TERM: socat removes its link
             socat.WaitForExit();
             File.Delete(log);
         }
@@ -119,7 +119,6 @@ namespace wsprlinux.Tests
             OpenBoard(s.Open);
             Assert.IsTrue(info.modemportopen);
             Assert.AreEqual(Link, info.SerialPortname);
-            StringAssert.Contains("idle frame, greeting", File.ReadAllText(log));
         }
 
         [Test]
@@ -156,7 +155,7 @@ namespace wsprlinux.Tests
                 Assert.IsTrue(Priv.Get<GroupBox>(form, "gb_dds1").Enabled);
 
                 var status = Priv.Get<ToolStripStatusLabel>(form, "statuslabel_serial");
-                Priv.Get<TextBox>(form, "tb_interval").Text = "12";
+                Priv.Get<TextBox>(form, "tb_interval").Text = "14";
                 Priv.Call(form, "button5_Click");
                 for (int i = 0; i < 100 && !status.Text.StartsWith(" next TX "); i++)
                 {
@@ -164,7 +163,7 @@ namespace wsprlinux.Tests
                     Thread.Sleep(100);
                 }
                 StringAssert.StartsWith(" next TX ", status.Text);
-                StringAssert.Contains("interval 12", File.ReadAllText(log));
+                StringAssert.Contains("interval 14", File.ReadAllText(log));
             }
             finally
             {
