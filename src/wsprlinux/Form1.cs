@@ -1720,6 +1720,7 @@ namespace wsprlinux
 				info.callsign = "?";
 				info.qthloc = "?";
 				info.qrg = "14.0956";
+				cb_average.Text = cb_yaverage.Text = "1"; // as for a blank line above; "" stops the waterfall
 			}
 			if(sr != null) {sr.Close(); sr.Dispose();}
 			// Selects the first band entry whose text contains the stored qrg; for example,

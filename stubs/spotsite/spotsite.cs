@@ -7,7 +7,8 @@
  *     HTML table: time, call, MHz, SNR, drift, grid, dBm, W, reporter, reporter grid, km, mi.
  * Usage: spotsite <port> <seed file> <store file>. Seed lines (also the store's layout):
  * "when call MHz snr drift grid dBm reporter reporter-grid", when = minutes before the start
- * (rounded to an even minute) or yyyy-MM-ddTHH:mm (UTC). Stored spots are appended to the store.
+ * (rounded to an even minute) or yyyy-MM-ddTHH:mm (UTC). Stored spots are appended to the store;
+ * a new store starts with the seed.
  */
 using System;
 using System.Collections.Generic;
@@ -29,18 +30,17 @@ class SpotSite
     {
         DateTime now = DateTime.UtcNow;
         DateTime even = new DateTime(now.Year, now.Month, now.Day, now.Hour, now.Minute & ~1, 0);
-        foreach (string file in new[] { args[1], args[2] })
-            if (File.Exists(file))
-                foreach (string l in File.ReadAllLines(file))
-                {
-                    string[] f = l.Split(new[] { ' ', '\t' }, StringSplitOptions.RemoveEmptyEntries);
-                    if (f.Length < 9 || f[0].StartsWith("#")) continue;
-                    int ago;
-                    DateTime t = int.TryParse(f[0], out ago) ? even.AddMinutes(-(ago & ~1))
-                        : DateTime.ParseExact(f[0], "yyyy-MM-ddTHH:mm", Inv);
-                    Add(new Spot { t = t, call = f[1], mhz = double.Parse(f[2], Inv), snr = int.Parse(f[3]), drift = int.Parse(f[4]),
-                        grid = f[5], dbm = int.Parse(f[6]), reporter = f[7], rgrid = f[8] }, null);
-                }
+        bool fresh = !File.Exists(args[2]); // the seed goes into a new store only
+        foreach (string l in File.ReadAllLines(fresh ? args[1] : args[2]))
+        {
+            string[] f = l.Split(new[] { ' ', '\t' }, StringSplitOptions.RemoveEmptyEntries);
+            if (f.Length < 9 || f[0].StartsWith("#")) continue;
+            int ago;
+            DateTime t = int.TryParse(f[0], out ago) ? even.AddMinutes(-(ago & ~1))
+                : DateTime.ParseExact(f[0], "yyyy-MM-ddTHH:mm", Inv);
+            Add(new Spot { t = t, call = f[1], mhz = double.Parse(f[2], Inv), snr = int.Parse(f[3]), drift = int.Parse(f[4]),
+                grid = f[5], dbm = int.Parse(f[6]), reporter = f[7], rgrid = f[8] }, fresh ? args[2] : null);
+        }
         var http = new HttpListener();
         http.Prefixes.Add("http://127.0.0.1:" + args[0] + "/");
         http.Start();
