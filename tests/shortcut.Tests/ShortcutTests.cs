@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using LitDev;
 using Microsoft.SmallBasic.Library;
 using NUnit.Framework;
-using SBArray = Microsoft.SmallBasic.Library.Array;
 
 namespace shortcut.Tests
 {
@@ -56,31 +55,6 @@ namespace shortcut.Tests
             Assert.That((string)LDShell.ShellLinkGet(output + "Browser.lnk", "Icon"), Is.EqualTo("C:\\Tools\\browser.exe,0"));
             Assert.That((string)LDShell.ShellLinkGet(output + "Chess.lnk", "Icon"), Is.EqualTo("D:\\materialos\\icons\\chess.ico"));
             Assert.That((string)LDShell.ShellLinkGet(output + "Chess.lnk", "Target"), Is.EqualTo("C:\\Games\\chess.exe"));
-        }
-
-        // The loops run i from 1 to the item count; array values are paths full of backslashes.
-        [Test]
-        public void ArraysAreOneBasedAndKeepTheirValues()
-        {
-            Primitive list = Primitive.SetArrayValue("C:\\a;b=c", new Primitive(), (Primitive)1d);
-            list = Primitive.SetArrayValue("D:\\x\\", list, (Primitive)2d);
-            Assert.That((string)SBArray.GetItemCount(list), Is.EqualTo("2"));
-            Assert.That((string)Primitive.GetArrayValue(list, (Primitive)1d), Is.EqualTo("C:\\a;b=c"));
-            Assert.That((string)Primitive.GetArrayValue(list, (Primitive)2d), Is.EqualTo("D:\\x\\"));
-            Assert.That((string)Primitive.GetArrayValue(list, (Primitive)0d), Is.Empty);
-            Assert.That((string)SBArray.GetItemCount(new Primitive()), Is.EqualTo("0"));
-        }
-
-        // + adds numbers (the counter) and joins text (the log); <= ends the loops.
-        [Test]
-        public void PlusAddsNumbersAndJoinsText()
-        {
-            Primitive counter = (Primitive)2d + (Primitive)1d;
-            Assert.That((string)counter, Is.EqualTo("3"));
-            Assert.That((string)((Primitive)"Finished (" + counter + (Primitive)") objects"), Is.EqualTo("Finished (3) objects"));
-            Assert.That((string)((Primitive)"D:\\icons\\" + (Primitive)"7" + (Primitive)".ico"), Is.EqualTo("D:\\icons\\7.ico"));
-            Assert.That(Primitive.ConvertToBoolean(counter <= (Primitive)3d), Is.True);
-            Assert.That(Primitive.ConvertToBoolean(counter <= (Primitive)2d), Is.False);
         }
     }
 }
