@@ -9,7 +9,7 @@ bash start-site.sh || { echo "0 passed, 1 failed"; exit 1; }
 trap 'bash start-site.sh stop >/dev/null 2>&1' EXIT
 pass=0; fail=0
 for t in tests/*.Tests; do
-  out=$(xvfb-run -a dotnet test "$t" -nologo 2>&1)
+  out=$(timeout 1200 xvfb-run -a dotnet test "$t" -nologo 2>&1)
   echo "$out" | grep -E "^\s*(Failed|Passed|Skipped) |error|Error Message|Total tests|Passed!|Failed!" | head -100
   line=$(echo "$out" | grep -E "(Passed|Failed)! +- +Failed: " | tail -1)
   if [ -z "$line" ]; then echo "$t: no result"; fail=$((fail+1)); continue; fi
