@@ -21,14 +21,7 @@ namespace LitDev
             catch (IOException) { return ""; }
         }
 
-        // The folder part of a path, and the file name without its extension; '\' and '/' both separate.
-        public static Primitive GetFolder(Primitive path)
-        {
-            string s = path;
-            int end = s.LastIndexOfAny(new[] { '\\', '/' });
-            return end < 0 ? "" : s.Substring(0, end);
-        }
-
+        // The file name without its extension; '\' and '/' both separate.
         public static Primitive GetFile(Primitive path)
         {
             string s = path;

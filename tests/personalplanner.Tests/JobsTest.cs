@@ -20,6 +20,23 @@ namespace personalplanner
 		}
 
 		[Test]
+		public void ExportKeepsPageHeadBeforeHeading()
+		{
+			DBManager.Instance.DeleteAllObjectives();
+			DBManager.Instance.DeleteAllObjectivesManager();
+			ObjectivesManager lifetime = new ObjectivesManager(DateTime.Today, false, false, false);
+			DBManager.Instance.SaveObjectivesManager(lifetime);
+			Objective goal = new Objective("Get some sun", "d", false, lifetime);
+			lifetime.AddObjective(goal);
+			DBManager.Instance.SaveObjective(goal);
+			string file = Path.GetTempFileName();
+			Exporter.ExportToHTML(DateTime.Today, DateTime.Today, File.CreateText(file));
+			Assert.AreEqual("<html><head><title> Personal Planner </title></head><body><h1>Lifetime: </h1><ul><li>Get some sun</li></ul></body></html>",
+				File.ReadAllText(file).Trim());
+			File.Delete(file);
+		}
+
+		[Test]
 		public void ZipIsReadableBySharpZipLib()
 		{
 			string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());

@@ -2,7 +2,6 @@
 using System;
 using System.Drawing;
 using System.IO;
-using System.Reflection;
 using System.Windows.Forms;
 using NUnit.Framework;
 using wsprlinux;
@@ -14,16 +13,6 @@ namespace wsprlinux.Tests
     {
         string dir, olddir;
         Form1 form;
-
-        static T Get<T>(object o, string name)
-        {
-            return (T)o.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(o);
-        }
-
-        static void Call(object o, string name, params object[] args)
-        {
-            o.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(o, args);
-        }
 
         [SetUp]
         public void SetUp()
@@ -39,7 +28,7 @@ namespace wsprlinux.Tests
         void CloseForm()
         {
             // What closing the window runs: stops the web helper and the maps, saves the config.
-            Call(form, "Form1_FormClosing_1", null, null);
+            Priv.Call(form, "Form1_FormClosing_1", null, null);
             form.Dispose();
             form = null;
         }
@@ -55,7 +44,7 @@ namespace wsprlinux.Tests
         [Test]
         public void R1_SetupKeepsGoodCallAndLocatorAcrossRestartAndRefusesBadOnes()
         {
-            TextBox call = Get<TextBox>(form, "tb_call"), loc = Get<TextBox>(form, "tb_qthloc");
+            TextBox call = Priv.Get<TextBox>(form, "tb_call"), loc = Priv.Get<TextBox>(form, "tb_qthloc");
             call.Text = "dl1abc";
             loc.Text = "JO31LK";
             call.Text = "DL1ABC!";
@@ -69,18 +58,18 @@ namespace wsprlinux.Tests
             form = new Form1();
             Assert.AreEqual("DL1ABC", info.callsign);
             Assert.AreEqual("JO31LK", info.qthloc);
-            Assert.AreEqual("DL1ABC", Get<TextBox>(form, "tb_call").Text);
-            Assert.AreEqual("DL1ABC JO31LK", Get<Label>(form, "lb_callsign").Text);
+            Assert.AreEqual("DL1ABC", Priv.Get<TextBox>(form, "tb_call").Text);
+            Assert.AreEqual("DL1ABC JO31LK", Priv.Get<Label>(form, "lb_callsign").Text);
         }
 
         [Test]
         public void R2_BandEntrySetsBandQrgAndStatusLine()
         {
-            ComboBox band = Get<ComboBox>(form, "comboBox1");
+            ComboBox band = Priv.Get<ComboBox>(form, "comboBox1");
             band.SelectedIndex = band.Items.IndexOf("  40m   7.0386 MHz");
             Assert.AreEqual("40", info.band);
             Assert.AreEqual("7.0386", info.qrg);
-            Assert.AreEqual("7.0386 MHz", Get<ToolStripStatusLabel>(form, "lb_info").Text);
+            Assert.AreEqual("7.0386 MHz", Priv.Get<ToolStripStatusLabel>(form, "lb_info").Text);
         }
 
         [Test]
@@ -90,14 +79,14 @@ namespace wsprlinux.Tests
                 "261218 1050   5 -21  0.3  14.097010  G4XYZ IO91 30  0     1    0\n" +
                 "261218 1052   7 -18  0.1  14.097120  DL1ABC JO31 37 -1     1    0\n" +
                 "261218 1054   6 -15  0.2  14.097125  DL1ABC JO31 37  0     1    0\n");
-            Call(form, "loadSpots");
-            var list = Get<kmBindingList<string>>(form, "liste");
+            Priv.Call(form, "loadSpots");
+            var list = Priv.Get<kmBindingList<string>>(form, "liste");
             Assert.AreEqual(3, list.Count);
             StringAssert.StartsWith("261218 1054 -15 14.097125 DL1ABC   JO31 37", list[0]);
             StringAssert.Contains("G4XYZ", list[2]);
 
-            Get<CheckBox>(form, "cb_sort").Checked = true;
-            Call(form, "loadSpots");
+            Priv.Get<CheckBox>(form, "cb_sort").Checked = true;
+            Priv.Call(form, "loadSpots");
             CollectionAssert.AreEqual(new[] { "DL1ABC     14.097125  37", "G4XYZ      14.097010  30" }, list);
         }
     }

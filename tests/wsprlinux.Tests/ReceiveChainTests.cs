@@ -14,10 +14,18 @@ using wsprlinux;
 
 namespace wsprlinux.Tests
 {
+    // Every fixture's Form1 starts the web thread at once: point it at this machine before any runs.
+    [SetUpFixture]
+    public class SpotSiteOnThisMachine
+    {
+        [OneTimeSetUp]
+        public void Point() { Properties.Settings.Default["SpotSite"] = ReceiveChainTests.Site; }
+    }
+
     [TestFixture]
     public class ReceiveChainTests
     {
-        const string Site = "http://127.0.0.1:18473";
+        internal const string Site = "http://127.0.0.1:18473";
         static readonly string Root = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../.."));
         Process site;
         string seed, dir, olddir;
@@ -42,7 +50,6 @@ namespace wsprlinux.Tests
             site = Process.Start(new ProcessStartInfo("mono", Root + "/stubs/spotsite/bin/Debug/net48/spotsite.exe 18473 "
                 + seed + " " + seed + ".store") { UseShellExecute = false });
             for (int i = 0; i < 50 && Page("findcall=X") == null; i++) Thread.Sleep(200);
-            Properties.Settings.Default["SpotSite"] = Site;
         }
 
         [OneTimeTearDown]
