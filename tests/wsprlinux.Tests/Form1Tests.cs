@@ -1,4 +1,4 @@
-// Jobs R1, R2, R5 through Form1 (needs a display: run under xvfb-run).
+// Jobs R1, R2, R5, R7 through Form1 (needs a display: run under xvfb-run).
 using System;
 using System.Drawing;
 using System.IO;
@@ -88,6 +88,22 @@ namespace wsprlinux.Tests
             Priv.Get<CheckBox>(form, "cb_sort").Checked = true;
             Priv.Call(form, "loadSpots");
             CollectionAssert.AreEqual(new[] { "DL1ABC     14.097125  37", "G4XYZ      14.097010  30" }, list);
+        }
+
+        [Test]
+        public void R7_MapButtonMarksTheReceivedLocators()
+        {
+            var web = Priv.Get<webthread>(form, "getweb");
+            lock (info.listlock) web.myRXqthlocs.AddRange(new[] { "JO01", "FN31pr" });
+            Priv.Call(form, "button4_Click", null, EventArgs.Empty);
+            var m = Priv.Get<map>(form, "mymap");
+            m.stop();
+            Bitmap b = m.getPic();
+            Assert.AreEqual(new Size(640, 480), b.Size);
+            // JO01 (centre 51.52 N, 1.04 E) and FN31PR (41.73 N, 72.71 W) on a 640 x 480 world grid.
+            Assert.AreEqual(Color.Red.ToArgb(), b.GetPixel(321, 102).ToArgb());
+            Assert.AreEqual(Color.Red.ToArgb(), b.GetPixel(190, 128).ToArgb());
+            Assert.AreNotEqual(Color.Red.ToArgb(), b.GetPixel(500, 400).ToArgb());
         }
     }
 }

@@ -1,8 +1,5 @@
-// Rules of info's checks and conversions, and job R7 (map of locators).
+// Rules of info's checks and conversions.
 using System;
-using System.Collections.Generic;
-using System.Drawing;
-using System.Threading;
 using NUnit.Framework;
 using wsprlinux;
 
@@ -43,22 +40,6 @@ namespace wsprlinux.Tests
             long t = new DateTime(2026, 12, 18, 10, 48, 0).Ticks / 100000000;
             Assert.AreEqual("2026-12-18 10:48", info.datum(t));
             Assert.AreEqual("2026-12-18 10:48", info.datum(t.ToString()));
-        }
-
-        [Test]
-        public void R7_LoadPicMarksEachLocatorAtItsPosition()
-        {
-            var m = new map();
-            m.loadPic(new List<string> { "JO01", "FN31pr" });
-            for (int i = 0; i < 100 && !m.newpic; i++) Thread.Sleep(50);
-            m.stop();
-            Assert.IsTrue(m.newpic);
-            Bitmap b = m.getPic();
-            Assert.AreEqual(new Size(640, 480), b.Size);
-            // JO01 (centre 51.52 N, 1.04 E) and FN31PR (41.73 N, 72.71 W) on a 640 x 480 world grid.
-            Assert.AreEqual(Color.Red.ToArgb(), b.GetPixel(321, 102).ToArgb());
-            Assert.AreEqual(Color.Red.ToArgb(), b.GetPixel(190, 128).ToArgb());
-            Assert.AreNotEqual(Color.Red.ToArgb(), b.GetPixel(500, 400).ToArgb());
         }
     }
 }
