@@ -19,10 +19,8 @@ namespace wsprlinux.Tests
         {
             olddir = Environment.CurrentDirectory;
             dir = Path.Combine(Path.GetTempPath(), "wsprlinux-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(Path.Combine(dir, "wav"));
-            Environment.CurrentDirectory = info.cwd = dir;
             info.callsign = info.qthloc = info.qrg = info.band = info.mycall = info.friendcallsign = info.spotband = "";
-            form = new Form1();
+            form = Priv.NewForm(dir);
         }
 
         void CloseForm()
