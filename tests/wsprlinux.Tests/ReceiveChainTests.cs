@@ -70,7 +70,7 @@ namespace wsprlinux.Tests
         public void SetUp()
         {
             olddir = Environment.CurrentDirectory;
-            dir = Path.Combine(Path.GetTempPath(), "wsprlinux-" + Guid.NewGuid().ToString("N"));
+            dir = Priv.NewDir();
             info.callsign = info.qthloc = info.qrg = info.band = info.mycall = info.friendcallsign = info.spotband = "";
             Directory.CreateDirectory(dir);
             Environment.CurrentDirectory = info.cwd = dir;

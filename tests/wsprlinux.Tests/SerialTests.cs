@@ -28,6 +28,12 @@ namespace wsprlinux.Tests
                     m.Invoke(o, args);
         }
 
+        // A fresh working folder for one test.
+        public static string NewDir()
+        {
+            return Path.Combine(Path.GetTempPath(), "wsprlinux-" + Guid.NewGuid().ToString("N"));
+        }
+
         public static Form1 NewForm(string dir)
         {
             Directory.CreateDirectory(Path.Combine(dir, "wav"));
@@ -144,7 +150,7 @@ namespace wsprlinux.Tests
         public void R8_FormConnectsEnablesDdsControlsAndSendsIntervalAndNextTx()
         {
             olddir = Environment.CurrentDirectory;
-            dir = Path.Combine(Path.GetTempPath(), "wsprlinux-" + Guid.NewGuid().ToString("N"));
+            dir = Priv.NewDir();
             var form = Priv.NewForm(dir);
             try
             {
@@ -182,7 +188,7 @@ namespace wsprlinux.Tests
         public void SetUp()
         {
             olddir = Environment.CurrentDirectory;
-            dir = Path.Combine(Path.GetTempPath(), "wsprlinux-" + Guid.NewGuid().ToString("N"));
+            dir = Priv.NewDir();
             form = Priv.NewForm(dir);
         }
 
