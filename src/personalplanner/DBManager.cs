@@ -136,8 +136,13 @@ namespace personalplanner
 			Save();
 		}
 		
+		/// <summary>
+		/// Deletes every group and, as relation rel ties them, the objectives that name one.
+		/// </summary>
 		public void DeleteAllObjectivesManager()
 		{
+			foreach(DataRow row in objectives.Select(Constants.OBJECTIVES_TI_ID+" IS NOT NULL"))
+				row.Delete();
 			timeInterval.Rows.Clear();
 			Save();
 		}

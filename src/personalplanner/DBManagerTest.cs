@@ -36,6 +36,13 @@ namespace personalplanner
             obj.Text = "ABRACADABRA";
             dbm.ChangeObjective(obj2);
             dbm.ChangeObjective(obj);
+            Assert.IsTrue(dbm.GetObjectiveById(obj2.Id).Marked);
+            Assert.AreEqual("ABRACADABRA", dbm.GetObjectiveById(obj.Id).Text);
+
+            // Deleting the groups deletes their objectives; one without a group stays.
+            dbm.DeleteAllObjectivesManager();
+            Assert.IsNull(dbm.GetObjectiveById(obj2.Id));
+            Assert.IsNotNull(dbm.GetObjectiveById(obj.Id));
         }
 
         [Test]

@@ -62,6 +62,11 @@ namespace personalplanner
 			dbm.SaveObjective(obj6);
 			
 			Exporter.ExportToHTML(DateTime.Today.AddMonths(-3), DateTime.Today.AddYears(2), sw);
+			String html = File.ReadAllText("tamtam.html");
+			StringAssert.Contains("<h3>Day: " + DateTime.Today.ToLongDateString() + "</h3><ul><li>Day1</li><li>Day2</li></ul>", html);
+			StringAssert.Contains("<h1>Year: " + DateTime.Today.AddMonths(-3).Year + "</h1><ul><li>Year1</li></ul>", html);
+			StringAssert.Contains("<h2>Month: " + DateTime.Today.Month + " " + DateTime.Today.AddYears(1).Year + "</h2><ul><li>Month1</li></ul>", html);
+			StringAssert.Contains("<h1>Lifetime: </h1><ul><li>Life1</li><li>Life2</li></ul>", html);
 			
 		}
 

@@ -51,6 +51,13 @@ namespace personalplanner
 			foreach (ObjectivesManager om in collection)
 			{
 			}
+			// Lifetime first, then the year, then the two equal days.
+			Assert.AreSame(tmp3, collection[0]);
+			Assert.AreSame(tmp4, collection[1]);
+
+			collection.Sort("Date",SortOrderEnum.Descending);
+			Assert.AreSame(tmp4, collection[2]);
+			Assert.AreSame(tmp3, collection[3]);
 			
 		}
 		

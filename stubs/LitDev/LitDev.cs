@@ -5,6 +5,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using Microsoft.SmallBasic.Library;
 using Microsoft.SmallBasic.Library.Internal;
 
@@ -14,10 +15,10 @@ namespace LitDev
     {
         public static Primitive AppDataFolder => Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData);
 
-        // Every folder below path, at any depth, as full paths.
+        // Every folder below path, at any depth, as full paths in name order.
         public static Primitive GetAllDirectories(Primitive path)
         {
-            try { return Primitive.FromList(Directory.GetDirectories(LocalPath.Of(path), "*", SearchOption.AllDirectories)); }
+            try { return Primitive.FromList(Directory.GetDirectories(LocalPath.Of(path), "*", SearchOption.AllDirectories).OrderBy(d => d, StringComparer.OrdinalIgnoreCase)); }
             catch (IOException) { return ""; }
         }
 
@@ -51,6 +52,8 @@ namespace LitDev
                         return line.Substring(property.ToString().Length + 1);
             }
             catch (IOException) { }
+            catch (ArgumentException) { } // an empty or malformed path
+            catch (UnauthorizedAccessException) { }
             return "";
         }
 

@@ -3,6 +3,7 @@
 // _SmallBasicProgram.cs calls.
 using System;
 using System.IO;
+using System.Linq;
 using Microsoft.SmallBasic.Library.Internal;
 
 namespace Microsoft.SmallBasic.Library
@@ -16,14 +17,14 @@ namespace Microsoft.SmallBasic.Library
 
     public static class File
     {
-        // Full paths of the files in a folder; an empty array when the folder can't be read.
+        // Full paths of the files in a folder, in name order as Windows lists them; an empty array when the folder can't be read.
         public static Primitive GetFiles(Primitive directoryPath) => List(() => Directory.GetFiles(LocalPath.Of(directoryPath)));
 
         public static Primitive GetDirectories(Primitive directoryPath) => List(() => Directory.GetDirectories(LocalPath.Of(directoryPath)));
 
         static Primitive List(Func<string[]> list)
         {
-            try { return Primitive.FromList(list()); }
+            try { return Primitive.FromList(list().OrderBy(p => p, StringComparer.OrdinalIgnoreCase)); }
             catch (IOException) { return ""; }
             catch (UnauthorizedAccessException) { return ""; }
         }

@@ -14,7 +14,9 @@ namespace shortcut.Tests
     {
         const string Menu = "Microsoft/Windows/Start Menu/Programs/";
 
-        // S1: shortcuts from the machine-wide menu, the per-user menu and a per-user subfolder.
+        // S1: shortcuts from the machine-wide menu, the per-user menu and per-user subfolders, the
+        // first of them empty: its entry of folders1 is missing, so item 1 reads as "" and the
+        // last subfolder's shortcut is left out. A subfolder gives its first shortcut by name.
         [Test]
         public void ApplyCopiesEachShortcutWithItsIconAndCountsThem()
         {
@@ -23,13 +25,15 @@ namespace shortcut.Tests
             Directory.CreateDirectory(dir);
             Directory.SetCurrentDirectory(dir);
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(dir, "AppData"));
-            foreach (string d in new[] { "C:/ProgramData/" + Menu, "AppData/" + Menu + "Games", "D:/materialos/icons", "D:/materialos/new_shortcuts" })
+            foreach (string d in new[] { "C:/ProgramData/" + Menu, "AppData/" + Menu + "Accessories", "AppData/" + Menu + "Games", "AppData/" + Menu + "Office", "D:/materialos/icons", "D:/materialos/new_shortcuts" })
                 Directory.CreateDirectory(d);
             LDShell.ShellLinkSet("C:/ProgramData/" + Menu + "Editor.lnk", "C:\\Tools\\editor.exe", "-n", "C:\\Tools", "Edit", "C:\\Tools\\editor.exe,0", "", "1");
             LDShell.ShellLinkSet("AppData/" + Menu + "Browser.lnk", "C:\\Tools\\browser.exe", "", "C:\\Tools", "", "C:\\Tools\\browser.exe,0", "", "1");
             LDShell.ShellLinkSet("AppData/" + Menu + "Games/Chess.lnk", "C:\\Games\\chess.exe", "", "C:\\Games", "", "", "", "1");
+            LDShell.ShellLinkSet("AppData/" + Menu + "Games/Checkers.lnk", "C:\\Games\\checkers.exe", "", "C:\\Games", "", "", "", "1");
+            LDShell.ShellLinkSet("AppData/" + Menu + "Office/Notes.lnk", "C:\\Office\\notes.exe", "", "C:\\Office", "", "", "", "1");
             System.IO.File.WriteAllText("D:/materialos/icons/editor.ico", "");
-            System.IO.File.WriteAllText("D:/materialos/icons/chess.ico", "");
+            System.IO.File.WriteAllText("D:/materialos/icons/checkers.ico", "");
 
             new Thread(_SmallBasicProgram._Main) { IsBackground = true }.Start();
             Form form = null;
@@ -48,13 +52,13 @@ namespace shortcut.Tests
             form.Invoke((Action)form.Close);
 
             Assert.That(text.Split('\n').Skip(1), Is.EqualTo(new[] {
-                "Applied icon for Editor", "Keeping default icon for Browser", "Applied icon for Chess", "Finished (3) objects" }));
+                "Applied icon for Editor", "Keeping default icon for Browser", "Keeping default icon for ", "Applied icon for Checkers", "Finished (4) objects" }));
             string output = "D:/materialos/new_shortcuts/";
             Assert.That((string)LDShell.ShellLinkGet(output + "Editor.lnk", "Icon"), Is.EqualTo("D:\\materialos\\icons\\editor.ico"));
             Assert.That((string)LDShell.ShellLinkGet(output + "Editor.lnk", "Args"), Is.EqualTo("-n"));
             Assert.That((string)LDShell.ShellLinkGet(output + "Browser.lnk", "Icon"), Is.EqualTo("C:\\Tools\\browser.exe,0"));
-            Assert.That((string)LDShell.ShellLinkGet(output + "Chess.lnk", "Icon"), Is.EqualTo("D:\\materialos\\icons\\chess.ico"));
-            Assert.That((string)LDShell.ShellLinkGet(output + "Chess.lnk", "Target"), Is.EqualTo("C:\\Games\\chess.exe"));
+            Assert.That((string)LDShell.ShellLinkGet(output + "Checkers.lnk", "Icon"), Is.EqualTo("D:\\materialos\\icons\\checkers.ico"));
+            Assert.That((string)LDShell.ShellLinkGet(output + "Checkers.lnk", "Target"), Is.EqualTo("C:\\Games\\checkers.exe"));
         }
     }
 }
