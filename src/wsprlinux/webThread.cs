@@ -307,9 +307,9 @@ namespace wsprlinux{
                 // Starts at 1 because token 0 is the first row's marker; values gather into entry
                 // as "value"; pieces, and each marker hands the finished previous row to
                 // CallListEntry and starts a new one.
-                for (int i = 1; i < lines.Length; i++)
+                for (int i = 1; i <= lines.Length; i++)
                 {
-                    if (lines[i] == "*")
+                    if (i == lines.Length || lines[i] == "*") // the page's last row ends with it
                     {
                         CallListEntry ee = new CallListEntry(entry);
                         // Rows whose time text begins with 2038 are parsed but not stored.

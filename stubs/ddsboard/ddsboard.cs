@@ -7,7 +7,8 @@
  * logged and not confirmed. The idle frame "C" gets the greeting and a parameter request "#@".
  * Settings received are kept and reported back after "W" (sent last in the program's setAll).
  * "N" (next TX) reports the next slot with "#0" and, from second 1 of the next even minute,
- * the transmit progress "#9<symbol>" for the 162 WSPR symbols, 0.683 s each.
+ * the transmit progress "#9<symbol>" for the 162 WSPR symbols, 0.683 s each; "O" (off) and "F"
+ * (tuning) end it.
  * Build: mcs -out:ddsboard.exe ddsboard.cs
  */
 using System;
@@ -136,8 +137,8 @@ namespace ddsboard
 			case 'L': Keep('L', Word(p, 1).ToString(), "RF level"); break;
 			case 'E': Log("frequency " + (uint)(p[1] << 24 | p[2] << 16 | p[3] << 8 | p[4]) + " Hz"); break;
 			case 'R': Log(p[1] == 0xff ? "RTC back to GPS time" : "RTC set " + p[1] + ":" + p[2] + ":" + p[3]); break;
-			case 'O': mode = "off"; Log("mode off"); break;
-			case 'F': mode = "tuning"; Log("mode tuning"); break;
+			case 'O': EndTx(); mode = "off"; Log("mode off"); break;
+			case 'F': EndTx(); mode = "tuning"; Log("mode tuning"); break;
 			case 'W': mode = "wspr"; Log("mode wspr, reporting settings"); Report(); break;
 			case 'N': NextTx(); break;
 			default: Log("unknown command '" + c + "'"); break;
@@ -192,6 +193,14 @@ namespace ddsboard
 				Log("TX end");
 				StopTx();
 			}
+		}
+
+		// Switched off or to tuning, the board ends a running or waiting transmission at once.
+		static void EndTx()
+		{
+			if (txtimer != null)
+				Log(symbol > 0 ? "TX ended at symbol " + symbol : "next TX cancelled");
+			StopTx();
 		}
 
 		static void StopTx()

@@ -34,7 +34,6 @@ namespace wsprlinux.Tests
         public void StartSite()
         {
             // Spots held by the site: minutes ago, call, MHz, snr, drift, grid, dBm, reporter, its grid.
-            // The 600-minute rows (outside the 6-hour window) end each page.
             seed = Path.GetTempFileName();
             File.WriteAllLines(seed, new[] {
                 "10 K1ABC 14.097040 -15 0 FN42 37 DL1ABC JO62",
@@ -42,11 +41,7 @@ namespace wsprlinux.Tests
                 "20 G4XYZ 14.097125 -20 0 IO91 33 DL1ABC JO62",
                 "30 VK2DEF 14.097170 -22 0 QF56 30 DL0FRD JO62",
                 "10 DL1ABC 14.097100 -18 0 JO62 37 G4XYZ IO91",
-                "12 DL0FRD 14.097090 -9 0 JO62 30 K1ABC FN42",
-                "600 K1ABC 14.097040 -15 0 FN42 37 DL1ABC JO62",
-                "600 K1ABC 14.097040 -15 0 FN42 37 DL0FRD JO62",
-                "600 DL1ABC 14.097100 -18 0 JO62 37 K1ABC FN42",
-                "600 DL0FRD 14.097090 -9 0 JO62 30 G4XYZ IO91" });
+                "12 DL0FRD 14.097090 -9 0 JO62 30 K1ABC FN42" });
             site = Process.Start(new ProcessStartInfo("mono", Root + "/stubs/spotsite/bin/Debug/net48/spotsite.exe 18473 "
                 + seed + " " + seed + ".store") { UseShellExecute = false });
             for (int i = 0; i < 50 && Page("findcall=X") == null; i++) Thread.Sleep(200);
