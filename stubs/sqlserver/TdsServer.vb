@@ -19,7 +19,8 @@ Module TdsServer
             Using con As New SqliteConnection(connString)
                 con.Open()
                 Using cmd = con.CreateCommand()
-                    cmd.CommandText = File.ReadAllText(args(2))
+                    ' Text compares without case, as under SQL Server's default collation.
+                    cmd.CommandText = Regex.Replace(File.ReadAllText(args(2)), "\b(n?(var)?char\([^)]*\))", "$1 COLLATE NOCASE", RegexOptions.IgnoreCase)
                     cmd.ExecuteNonQuery()
                 End Using
             End Using

@@ -102,7 +102,9 @@ Public Class PagesTest
 
     <Test> Public Sub W05_EditOwnDetails()
         Dim name As String = Nothing
-        Dim b = NewCustomer(name)
+        NewCustomer(name)
+        ' signed in with the name in other letter case, as SQL Server compares it
+        Dim b = SignIn(name.ToUpper(), Pwd)
         b.Open("UserDetail.aspx")
         StringAssert.Contains("$txtFname", b.PostBack("lnkEdit"))
         StringAssert.DoesNotContain("$txtFname", b.PostBack("lnkCancel"))
