@@ -259,7 +259,8 @@ namespace personalplanner
 				pdb.GetBytes(32), pdb.GetBytes(16));
 
 			// Now we need to turn the resulting byte array into a string.
-			return System.Text.Encoding.Unicode.GetString(decryptedData); 
+			// A wrong password or damaged text gives null, as the byte array overloads do.
+			return decryptedData == null ? null : System.Text.Encoding.Unicode.GetString(decryptedData); 
 		}
 
 		/// <summary>

@@ -20,9 +20,10 @@ namespace personalplanner
 			ObjectivesManagersCollection myObjectivesManagersCollection = DBManager.Instance.GetAllObjectivesManagers();
 			for(int i=0;i<myObjectivesManagersCollection.Count;i++)
 			{
-				// Lifetime groups get their heading whatever the range. Other groups outside the
-				// range get no heading, but their goal list is still written.
+				// Lifetime groups are always in the range. Groups outside the range are not
+				// written.
 				bool isBetween = Utils.MyDayIsBetween(startDate, endDate, myObjectivesManagersCollection[i].Date, myObjectivesManagersCollection[i].Day, myObjectivesManagersCollection[i].Month, myObjectivesManagersCollection[i].Year);
+				if(!isBetween) continue;
 
 				// The string is reset for every group, so each group is written as its own
 				// complete html/body block, one line per group.

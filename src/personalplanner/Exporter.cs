@@ -1,7 +1,8 @@
 /*
  * Reads every stored group from DBManager.Instance and checks each against the range with
- * Utils.MyDayIsBetween, using the group's flags. It then writes one line of HTML per group: a
- * heading chosen by the flag combination, followed by a list of its objectives' text. The writer
+ * Utils.MyDayIsBetween, using the group's flags. It then writes one line of HTML per group in the
+ * range (a lifetime group always is): a heading chosen by the flag combination, followed by a
+ * list of its objectives' text. The writer
  * is closed at the end, so the caller cannot use it afterwards.
  */
 using System;
@@ -19,6 +20,7 @@ namespace personalplanner
 				// Lifetime groups get their heading whatever isBetween says; the other headings
 				// need the group to fall inside the range.
 				bool isBetween = Utils.MyDayIsBetween(startDate, endDate, ObjectivesManagers_collection[i].Date, ObjectivesManagers_collection[i].Day,ObjectivesManagers_collection[i].Month, ObjectivesManagers_collection[i].Year);
+				if(!isBetween) continue;
 				tmp = "<html><head><title> Personal Planner </title></head><body>";
 			//If lifetime
 				if( (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(false)) && (ObjectivesManagers_collection[i].Year.Equals(false))){
@@ -38,8 +40,8 @@ namespace personalplanner
 				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(false) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
 					tmp += String.Format("<h1>Year: ")+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h1>";		
 				}
-				// The objective list is written for every group, including groups outside the
-				// range or groups that match no heading.
+				// The objective list is written for every group in the range, including groups
+				// that match no heading.
 				tmp += "<ul>";
 				foreach( Objective objective in ObjectivesManagers_collection[i].MyObjectivesCollection){
 					tmp +="<li>"+objective.Text+"</li>";

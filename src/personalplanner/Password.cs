@@ -1,4 +1,5 @@
 using System;
+using System.Security.Cryptography;
 using personalplanner;
 
 namespace personalplanner
@@ -27,16 +28,22 @@ namespace personalplanner
             set { passwordHash = value; }
         }
 
+        // Stored as "salt:hash" (both Base64): a random salt, stretched with PBKDF2.
         public void SetInitialPassword(string password)
         {
-            Hash myCrypto = new Hash("SHA512");
-            passwordHash = myCrypto.Encrypt(password);
+            byte[] salt = new byte[16];
+            new RNGCryptoServiceProvider().GetBytes(salt);
+            passwordHash = Convert.ToBase64String(salt) + ":" + Convert.ToBase64String(new Rfc2898DeriveBytes(password, salt, 10000).GetBytes(64));
         }
 
+        // A stored hash with no salt is a single SHA512, as stored before salting.
         public bool CheckPassword(string oldpasshash, string password)
         {
             Hash myCrypto = new Hash("SHA512");
             string myHashedPassword = myCrypto.Encrypt(password);
+            int colon = oldpasshash.IndexOf(':');
+            if (colon > 0)
+                myHashedPassword = oldpasshash.Substring(0, colon + 1) + Convert.ToBase64String(new Rfc2898DeriveBytes(password, Convert.FromBase64String(oldpasshash.Substring(0, colon)), 10000).GetBytes(64));
 
             if (oldpasshash.Equals(myHashedPassword))
                 return true;

@@ -294,6 +294,7 @@ namespace personalplanner
 			// Only the presence of the value is checked. Whatever path it holds still counts as
 			// enabled.
 			string exeName = key.GetValue(REGKEY_RUN_TRAY_ON_STARTUP) as string;
+			key.Close();
 			if(exeName == null) return false;
 			return true;			
 		}
@@ -438,7 +439,7 @@ namespace personalplanner
 			SetRegistryStringValue(registryKey, value.ToString());	
 		}
 		/// <summary>
-		/// Returns null when the application key is absent. A missing value is written back with
+		/// Creates the application key when it is absent. A missing value is written back with
 		/// the default, so later reads see a stored value.
 		/// </summary>
 		private static string GetRegistryStringValue(string registryKey, string defaultValue)
@@ -449,7 +450,7 @@ namespace personalplanner
 			RegistryKey key = Registry.CurrentUser.OpenSubKey(regPath, true);
 			if(key == null) 
 			{
-				key = Registry.CurrentUser.OpenSubKey(regPath, true);
+				key = Registry.CurrentUser.CreateSubKey(regPath);
 				if(key == null) return null;
 			}
 			string value = null;
@@ -467,8 +468,7 @@ namespace personalplanner
 
 		private static bool GetRegistryBoolValue(string registryKey, bool defaultValue)
 		{
-			// Convert.ToBoolean accepts "True" or "False" in any case. A null string gives false,
-			// so a missing application key reads as false, not as the default.
+			// Convert.ToBoolean accepts "True" or "False" in any case.
 			return Convert.ToBoolean(GetRegistryStringValue(registryKey, defaultValue.ToString()));	
 		}
 
@@ -480,7 +480,7 @@ namespace personalplanner
 			RegistryKey key = Registry.CurrentUser.OpenSubKey(regPath, true);
 			if(key == null) 
 			{
-				key = Registry.CurrentUser.OpenSubKey(regPath, true);
+				key = Registry.CurrentUser.CreateSubKey(regPath);
 			}
 			key.SetValue(registryKey, val);
 			key.Close();

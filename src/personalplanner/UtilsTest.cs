@@ -14,9 +14,9 @@ namespace personalplanner
 		{
 			
 			// All dates are relative to today, so the expected results hold on whatever day the
-			// test runs.
-			DateTime date1 = DateTime.Today;
-			DateTime date2 =  DateTime.Today.AddDays(1);
+			// test runs; the first two are the first and second day of this month.
+			DateTime date1 = DateTime.Today.AddDays(1 - DateTime.Today.Day);
+			DateTime date2 =  date1.AddDays(1);
 			DateTime date3 = DateTime.Today.AddYears(-5);
 			DateTime date4 = DateTime.Today.AddMonths(2);
 			DateTime date5 = DateTime.Today.AddYears(3);

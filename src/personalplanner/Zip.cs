@@ -27,6 +27,8 @@ namespace personalplanner
 		public bool Compression(int intLvlZip, string pathFisier, string strExt)
 		{
 			bool reusit = false;
+			ZipOutputStream sout = null;
+			FileStream fin = null;
 
 			try
 			{
@@ -40,12 +42,12 @@ namespace personalplanner
 				
 				nume = Path.GetDirectoryName(pathFisier) + "\\" + Path.GetFileNameWithoutExtension(pathFisier) + strExt;
 
-				ZipOutputStream sout = new ZipOutputStream(File.Create(nume));
+				sout = new ZipOutputStream(File.Create(nume));
 
 				// Specify Compression Level
 				sout.SetLevel(intLvlZip);
 
-				FileStream fin = File.OpenRead(StrPathFichier);
+				fin = File.OpenRead(StrPathFichier);
 				ZipEntry entry  = new ZipEntry(Path.GetFileName(StrPathFichier));
 		
 				sout.PutNextEntry(entry);
@@ -69,6 +71,8 @@ namespace personalplanner
 			} 
 			catch
 			{
+				if (fin != null) fin.Close();
+				if (sout != null) sout.Close();
 				return reusit;
 			}
 		}

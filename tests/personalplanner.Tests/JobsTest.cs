@@ -17,6 +17,7 @@ namespace personalplanner
 			string cipher = EncDec.Encrypt("Get some sun", "secret");
 			Assert.AreNotEqual("Get some sun", cipher);
 			Assert.AreEqual("Get some sun", EncDec.Decrypt(cipher, "secret"));
+			Assert.IsNull(EncDec.Decrypt(cipher, "wrong"));
 		}
 
 		[Test]
@@ -29,6 +30,11 @@ namespace personalplanner
 			Objective goal = new Objective("Get some sun", "d", false, lifetime);
 			lifetime.AddObjective(goal);
 			DBManager.Instance.SaveObjective(goal);
+			ObjectivesManager lastYear = new ObjectivesManager(DateTime.Today.AddYears(-1), false, false, true);
+			DBManager.Instance.SaveObjectivesManager(lastYear);
+			Objective old = new Objective("Out of range", "d", false, lastYear);
+			lastYear.AddObjective(old);
+			DBManager.Instance.SaveObjective(old);
 			string file = Path.GetTempFileName();
 			Exporter.ExportToHTML(DateTime.Today, DateTime.Today, File.CreateText(file));
 			Assert.AreEqual("<html><head><title> Personal Planner </title></head><body><h1>Lifetime: </h1><ul><li>Get some sun</li></ul></body></html>",
@@ -78,11 +84,18 @@ namespace personalplanner
 			p.SetInitialPassword("gigi");
 			Assert.IsTrue(p.CheckPassword(p.PasswordHash, "gigi"));
 			Assert.IsFalse(p.CheckPassword(p.PasswordHash, "Gigi"));
+			Password same = new Password();
+			same.SetInitialPassword("gigi");
+			Assert.AreNotEqual(p.PasswordHash, same.PasswordHash);
+			Assert.IsTrue(p.CheckPassword(new Hash("SHA512").Encrypt("gigi"), "gigi"));
 		}
 
 		[Test]
 		public void RegSettingsValuesAndTrialDate()
 		{
+			Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(RegSettings.regPath, false);
+			RegSettings.SetConfirmExit(false);
+			Assert.IsFalse(RegSettings.IsConfirmExit());
 			RegSettings.CreateRegEntries();
 			Assert.IsTrue(RegSettings.IsConfirmExit());
 			RegSettings.SetConfirmExit(false);
