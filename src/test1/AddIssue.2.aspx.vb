@@ -18,13 +18,14 @@ Public Class AddIssue1
         Else
             number = cmd.ExecuteScalar + 1
         End If
+        DBconnection.Close()
     End Sub
 
     Private Sub btnSubmit_Click(sender As Object, e As System.EventArgs) Handles btnSubmit.Click
         If Page.IsValid Then
             Dim sqlQuery As String = String.Empty
             sqlQuery += "INSERT INTO Issue (Id,Subject, Description, Author,Date,status) "
-            sqlQuery += "VALUES (@Id,@Subject,@Description, @Author,@Date,@status)"
+            sqlQuery += "SELECT COALESCE(MAX(Id) + 1, @Id),@Subject,@Description, @Author,@Date,@status FROM Issue"
 
             Using connection As SqlConnection = DBconnection
                 Using command As New SqlCommand()
@@ -41,6 +42,7 @@ Public Class AddIssue1
                     End With
 
                     Try
+                        DBconnection.Open()
                         command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('The issue has been submited....');</script>")
                         ''Issue submited

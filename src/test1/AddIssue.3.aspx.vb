@@ -22,13 +22,14 @@ Public Class AddIssue2
         Else
             number = cmd.ExecuteScalar() + 1
         End If
+        DBconnection.Close()
     End Sub
     Private Sub btnSubmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
 
         Dim sSQL As String = String.Empty
 
         sSQL += "INSERT INTO Issue (Id,Subject, Description, Author,Date,status) "
-        sSQL += "VALUES (@Id,@Subject,@Description, @Author,@Date,@status)"
+        sSQL += "SELECT COALESCE(MAX(Id) + 1, @Id),@Subject,@Description, @Author,@Date,@status FROM Issue"
 
         If Me.Page.IsValid = True Then
             Using DBconnection
@@ -50,6 +51,7 @@ Public Class AddIssue2
 
                     Try
                         ' database exceptions always handled with a Try...Catch block
+                        DBconnection.Open()
                         command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('The issue has been submited....');</script>")
                         txtSubject.Text = ""

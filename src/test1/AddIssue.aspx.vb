@@ -15,7 +15,7 @@ Public Class AddIssue
 
     ''' <summary>
     ''' This runs on every request, postbacks included, so number is set before btnSubmit_Click
-    ''' reads it. The connection is left open for that handler.
+    ''' reads it. The connection is closed again; that handler reopens it.
     ''' </summary>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         DBconnection.Open()
@@ -28,15 +28,17 @@ Public Class AddIssue
         Else
             number = cmd.ExecuteScalar() + 1
         End If
+        DBconnection.Close()
 
     End Sub
     Private Sub btnSubmit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
         If Me.Page.IsValid Then
             Dim sqlCom As String = String.Empty
             sqlCom += "INSERT INTO Issue (Id,Subject, Description, Author,Date,status) "
-            sqlCom += "VALUES (@Id,@Subject,@Description, @Author,@Date,@status)"
-            ' The insert reuses the connection opened in Page_Load, and Using disposes it
-            ' afterwards.
+            sqlCom += "SELECT COALESCE(MAX(Id) + 1, @Id),@Subject,@Description, @Author,@Date,@status FROM Issue"
+            ' The insert reopens the connection that Page_Load closed, and Using disposes it
+            ' afterwards. The Id is taken in the insert itself (number only for an empty table),
+            ' so two submits at once do not get the same Id.
             Using DBconnection
                 Using command As New SqlCommand
                     With command
@@ -53,6 +55,7 @@ Public Class AddIssue
                         .Parameters.AddWithValue("@Status", "Open")
                     End With
                     Try
+                        DBconnection.Open()
                         command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('The issue has been submited....');</script>")
                         txtSubject.Text = ""

@@ -13,22 +13,23 @@ Public Class IssueClose1
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        lblId.Text = Request.QueryString("id")
-        txtSubject.Text = Request.QueryString("subject")
-        txtDes.Text = Request.QueryString("description")
-        txtAuthor.Text = Request.QueryString("Author")
-        txtDate.Text = Request.QueryString("date")
+        lblId.Text = Server.HtmlEncode(Request.QueryString("id"))
+        txtSubject.Text = Server.HtmlEncode(Request.QueryString("subject"))
+        txtDes.Text = Server.HtmlEncode(Request.QueryString("description"))
+        txtAuthor.Text = Server.HtmlEncode(Request.QueryString("Author"))
+        txtDate.Text = Server.HtmlEncode(Request.QueryString("date"))
 
         DBconnection.Open()
+        Try
+            cmd.Connection = DBconnection
+            cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
+            cmd.Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
 
-        cmd.Connection = DBconnection
-        cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
-        cmd.Parameters.AddWithValue("@IssueID", lblId.Text)
-
-        Repeater2.DataSource = cmd.ExecuteReader
-        Repeater2.DataBind()
-
-        DBconnection.Close()
+            Repeater2.DataSource = cmd.ExecuteReader
+            Repeater2.DataBind()
+        Finally
+            DBconnection.Close()
+        End Try
     End Sub
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
@@ -37,9 +38,10 @@ Public Class IssueClose1
 
         cmd.Connection = DBconnection
         cmd.CommandText = "Update Issue Set Status = 'Close' where id= @Id"
-        cmd.Parameters.AddWithValue("@Id", lblId.Text)
+        cmd.Parameters.AddWithValue("@Id", Request.QueryString("id"))
 
         cmd.ExecuteReader()
+        DBconnection.Close()
 
         Response.Redirect("~/admin/Issue/IssueList.aspx")
     End Sub

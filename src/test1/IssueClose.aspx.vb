@@ -15,13 +15,16 @@ Public Class IssueClose
         txtDate.Text = Server.HtmlEncode(Request.QueryString("date"))
 
         DBconnection.Open()
-        cmd.Connection = DBconnection
-        ' Replies are matched on the id query value; when none match, the repeater stays empty.
-        cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
-        cmd.Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
-        Repeater2.DataSource = cmd.ExecuteReader()
-        Repeater2.DataBind()
-        DBconnection.Close()
+        Try
+            cmd.Connection = DBconnection
+            ' Replies are matched on the id query value; when none match, the repeater stays empty.
+            cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
+            cmd.Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
+            Repeater2.DataSource = cmd.ExecuteReader()
+            Repeater2.DataBind()
+        Finally
+            DBconnection.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -36,6 +39,7 @@ Public Class IssueClose
         cmd.CommandText = "Update Issue Set Status = 'Close' where id = @Id"
         cmd.Parameters.AddWithValue("@Id", Request.QueryString("id"))
         cmd.ExecuteReader()
+        DBconnection.Close()
 
         Response.Redirect("~/admin/Issue/IssueList.aspx")
 

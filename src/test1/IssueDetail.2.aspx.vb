@@ -16,12 +16,15 @@ Public Class IssueDetail1
         txtAuthor.Text = Server.HtmlEncode(Request.QueryString("Author"))
         txtDate.Text = Server.HtmlEncode(Request.QueryString("date"))
         DBconnection.Open()
-        cmd.Connection = DBconnection
-        cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
-        cmd.Parameters.AddWithValue("@IssueID", issueId)
-        Repeater1.DataSource = cmd.ExecuteReader
-        Repeater1.DataBind()
-        DBconnection.Close()
+        Try
+            cmd.Connection = DBconnection
+            cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
+            cmd.Parameters.AddWithValue("@IssueID", issueId)
+            Repeater1.DataSource = cmd.ExecuteReader
+            Repeater1.DataBind()
+        Finally
+            DBconnection.Close()
+        End Try
         cmd.Connection = DBconnection
         DBconnection.Open()
         cmd.CommandText = "Select Max(Id) from IssueReply"
@@ -31,13 +34,14 @@ Public Class IssueDetail1
         Else
             number = cmd.ExecuteScalar + 1
         End If
+        DBconnection.Close()
     End Sub
 
     Private Sub btnReply_Click(sender As Object, e As System.EventArgs) Handles btnReply.Click
         If Page.IsValid Then
             Dim sqlQuery As String = String.Empty
             sqlQuery += "INSERT INTO IssueReply (Id,Message, PersonReply, DateReply,IssueID) "
-            sqlQuery += "VALUES (@Id,@Message,@PersonReply, @DateReply,@IssueID)"
+            sqlQuery += "SELECT COALESCE(MAX(Id) + 1, @Id),@Message,@PersonReply, @DateReply,@IssueID FROM IssueReply"
 
             Using connection As SqlConnection = DBconnection
                 Using command As New SqlCommand()
@@ -55,10 +59,12 @@ Public Class IssueDetail1
                     End With
 
                     Try
+                        DBconnection.Open()
                         command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('Reply success!');</script>")
                         ''Reply submited
                         txtMsg.Text = ""
+                        Response.Redirect(Request.RawUrl)
                     Catch ex As SqlException
                         ErrorMessage.Text = ex.Message.ToString()
                     Finally
@@ -69,7 +75,6 @@ Public Class IssueDetail1
 
                 End Using
             End Using
-            Response.Redirect(Request.RawUrl)
         End If
     End Sub
 End Class

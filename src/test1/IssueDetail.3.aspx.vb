@@ -14,22 +14,23 @@ Public Class IssueDetail2
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        lblId.Text = Request.QueryString("id")
-        txtSubject.Text = Request.QueryString("subject")
-        txtDes.Text = Request.QueryString("description")
-        txtAuthor.Text = Request.QueryString("Author")
-        txtDate.Text = Request.QueryString("date")
+        lblId.Text = Server.HtmlEncode(Request.QueryString("id"))
+        txtSubject.Text = Server.HtmlEncode(Request.QueryString("subject"))
+        txtDes.Text = Server.HtmlEncode(Request.QueryString("description"))
+        txtAuthor.Text = Server.HtmlEncode(Request.QueryString("Author"))
+        txtDate.Text = Server.HtmlEncode(Request.QueryString("date"))
 
         DBconnection.Open()
+        Try
+            cmd.Connection = DBconnection
+            cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
+            cmd.Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
 
-        cmd.Connection = DBconnection
-        cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
-        cmd.Parameters.AddWithValue("@IssueID", lblId.Text)
-
-        Repeater1.DataSource = cmd.ExecuteReader
-        Repeater1.DataBind()
-
-        DBconnection.Close()
+            Repeater1.DataSource = cmd.ExecuteReader
+            Repeater1.DataBind()
+        Finally
+            DBconnection.Close()
+        End Try
 
         cmd.Connection = DBconnection
         DBconnection.Open()
@@ -39,6 +40,7 @@ Public Class IssueDetail2
         Else
             number = cmd.ExecuteScalar() + 1
         End If
+        DBconnection.Close()
 
     End Sub
 
@@ -46,7 +48,7 @@ Public Class IssueDetail2
         Dim sSQL As String = String.Empty
 
         sSQL += "INSERT INTO IssueReply (Id,Message, PersonReply, DateReply,IssueID) "
-        sSQL += "VALUES (@Id,@Message,@PersonReply, @DateReply,@IssueID)"
+        sSQL += "SELECT COALESCE(MAX(Id) + 1, @Id),@Message,@PersonReply, @DateReply,@IssueID FROM IssueReply"
 
         If Me.Page.IsValid = True Then
             Using DBconnection
@@ -60,15 +62,17 @@ Public Class IssueDetail2
                         .Parameters.AddWithValue("@Message", txtMsg.Text)
                         .Parameters.AddWithValue("@PersonReply", User.Identity.Name)
                         .Parameters.AddWithValue("@DateReply", Date.Now)
-                        .Parameters.AddWithValue("@IssueID", lblId.Text)
+                        .Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
 
                     End With
 
                     Try
                         ' database exceptions always handled with a Try...Catch block
+                        DBconnection.Open()
                         command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('Reply success!');</script>")
                         txtMsg.Text = ""
+                        Response.Redirect(Request.RawUrl)
 
                     Catch objException As SqlException
                         ErrorMessage.Text = objException.Message.ToString
@@ -78,7 +82,6 @@ Public Class IssueDetail2
                     End Try
                 End Using
             End Using
-            Response.Redirect(Request.RawUrl)
         End If
     End Sub
 End Class

@@ -21,16 +21,20 @@ Public Class IssueDetail
         txtDate.Text = Server.HtmlEncode(Request.QueryString("date"))
 
         DBconnection.Open()
-        cmd.Connection = DBconnection
-        cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
-        cmd.Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
-        ' Binding must finish before the close below, since closing the connection also closes the
-        ' reader.
-        Repeater1.DataSource = cmd.ExecuteReader()
-        Repeater1.DataBind()
-        DBconnection.Close()
+        Try
+            cmd.Connection = DBconnection
+            cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
+            cmd.Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
+            ' Binding must finish before the close below, since closing the connection also closes the
+            ' reader.
+            Repeater1.DataSource = cmd.ExecuteReader()
+            Repeater1.DataBind()
+        Finally
+            DBconnection.Close()
+        End Try
 
-        ' The connection is reopened and left open because btnReply_Click inserts on it.
+        ' The connection is reopened for the max query and closed again; btnReply_Click reopens
+        ' it for the insert.
         cmd.Connection = DBconnection
         DBconnection.Open()
         cmd.CommandText = "Select Max(Id) from IssueReply"
@@ -41,6 +45,7 @@ Public Class IssueDetail
         Else
             number = cmd.ExecuteScalar() + 1
         End If
+        DBconnection.Close()
 
     End Sub
 
@@ -48,7 +53,9 @@ Public Class IssueDetail
         If Me.Page.IsValid Then
             Dim sqlCom As String = String.Empty
             sqlCom += "INSERT INTO IssueReply (Id,Message, PersonReply, DateReply,IssueID) "
-            sqlCom += "VALUES (@Id,@Message,@PersonReply, @DateReply,@IssueID)"
+            ' The Id is taken in the insert itself (number only for an empty table), so two
+            ' replies at once do not get the same Id.
+            sqlCom += "SELECT COALESCE(MAX(Id) + 1, @Id),@Message,@PersonReply, @DateReply,@IssueID FROM IssueReply"
             Using DBconnection
                 Using command As New SqlCommand
                     With command
@@ -63,9 +70,14 @@ Public Class IssueDetail
                         .Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
                     End With
                     Try
+                        DBconnection.Open()
                         command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('Reply success!');</script>")
                         txtMsg.Text = ""
+                        ' Only a saved reply reloads the same URL, which keeps the query-string
+                        ' header and lets the repeater list the new reply; a browser refresh then
+                        ' does not resend the form. A failure stays on the page with its message.
+                        Response.Redirect(Request.RawUrl)
 
                     Catch ex As SqlException
                         ErrorMessage.Text = ex.Message.ToString
@@ -74,10 +86,6 @@ Public Class IssueDetail
                     End Try
                 End Using
             End Using
-
-            ' Reloading the same URL keeps the query-string header and lets the repeater list the
-            ' new reply. A browser refresh then does not resend the form.
-            Response.Redirect(Request.RawUrl)
         End If
     End Sub
 End Class

@@ -11,11 +11,11 @@ Public Class IssueView1
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        lblId.Text = Request.QueryString("id")
-        txtSubject.Text = Request.QueryString("subject")
-        txtDes.Text = Request.QueryString("description")
-        txtAuthor.Text = Request.QueryString("Author")
-        txtDate.Text = Request.QueryString("date")
+        lblId.Text = Server.HtmlEncode(Request.QueryString("id"))
+        txtSubject.Text = Server.HtmlEncode(Request.QueryString("subject"))
+        txtDes.Text = Server.HtmlEncode(Request.QueryString("description"))
+        txtAuthor.Text = Server.HtmlEncode(Request.QueryString("Author"))
+        txtDate.Text = Server.HtmlEncode(Request.QueryString("date"))
 
         ' create new database connection
         Dim DBconnection As New SqlConnection(ConfigurationManager.ConnectionStrings("DefaultConnection").ConnectionString)
@@ -25,15 +25,16 @@ Public Class IssueView1
 
         ' open database connection
         DBconnection.Open()
+        Try
+            cmd.Connection = DBconnection
+            cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
+            cmd.Parameters.AddWithValue("@IssueID", Request.QueryString("id"))
 
-        cmd.Connection = DBconnection
-        cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
-        cmd.Parameters.AddWithValue("@IssueID", lblId.Text)
-
-        Repeater1.DataSource = cmd.ExecuteReader
-        Repeater1.DataBind()
-
-        DBconnection.Close()
+            Repeater1.DataSource = cmd.ExecuteReader
+            Repeater1.DataBind()
+        Finally
+            DBconnection.Close()
+        End Try
     End Sub
 
 End Class

@@ -14,12 +14,15 @@ Public Class IssueView
         txtAuthor.Text = Server.HtmlEncode(Request.QueryString("Author"))
         txtDate.Text = Server.HtmlEncode(Request.QueryString("date"))
         DBconnection.Open()
-        cmd.Connection = DBconnection
-        cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
-        cmd.Parameters.AddWithValue("@IssueID", issueId)
-        Repeater1.DataSource = cmd.ExecuteReader
-        Repeater1.DataBind()
-        DBconnection.Close()
+        Try
+            cmd.Connection = DBconnection
+            cmd.CommandText = "Select * from IssueReply Where IssueID = @IssueID"
+            cmd.Parameters.AddWithValue("@IssueID", issueId)
+            Repeater1.DataSource = cmd.ExecuteReader
+            Repeater1.DataBind()
+        Finally
+            DBconnection.Close()
+        End Try
     End Sub
 
 End Class

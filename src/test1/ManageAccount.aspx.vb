@@ -8,15 +8,15 @@ Public Class ManageAccount
     Inherits System.Web.UI.Page
 
     ''' <summary>
-    ''' Each request builds a fresh page and connection. Page_Load opens it, and the Finally in
-    ''' btnSave_Click closes it.
+    ''' Each request builds a fresh page and connection. Page_Load opens and closes it, and
+    ''' btnSave_Click opens it again and closes it in its Finally.
     ''' </summary>
     Dim DBconnection As New SqlConnection(ConfigurationManager.ConnectionStrings("DefaultConnection").ConnectionString)
     Dim cmd As New SqlCommand
     Dim number As Integer
 
     ''' <summary>
-    ''' Runs on every request, postbacks included, so btnSave_Click always uses the Id worked out
+    ''' Runs on every request, postbacks included, so btnSave_Click always has the Id worked out
     ''' during that same request.
     ''' </summary>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -30,6 +30,7 @@ Public Class ManageAccount
         Else
             number = cmd.ExecuteScalar + 1
         End If
+        DBconnection.Close()
 
     End Sub
 
@@ -38,12 +39,17 @@ Public Class ManageAccount
 
             Dim CommandText As [String] = [String].Empty
 
+            ' A user who already has a Customer row gets it updated; otherwise a row is inserted,
+            ' its Id taken in the insert itself (number only for an empty table).
+            CommandText += "UPDATE Customer SET FirstName=@FirstName, LastName=@LastName, Address=@Address, Phone=@Phone WHERE UserName=@UserName; "
+
             CommandText += "INSERT INTO Customer (Id,FirstName, LastName, Address,Phone,Email,UserName) "
 
-            CommandText += "VALUES (@Id,@FirstName, @LastName,@Address,@Phone,@Email,@UserName)"
+            CommandText += "SELECT (SELECT COALESCE(MAX(Id) + 1, @Id) FROM Customer),@FirstName, @LastName,@Address,@Phone,@Email,@UserName "
 
-            ' Disposes the connection that Page_Load opened. Load always fires before the button's
-            ' click event, so it is open here.
+            CommandText += "WHERE NOT EXISTS (SELECT * FROM Customer WHERE UserName=@UserName)"
+
+            ' Opens the connection again and disposes it afterwards.
             Using DBconnection
                 Using cmd As New SqlCommand()
                     With cmd
@@ -63,6 +69,7 @@ Public Class ManageAccount
                     End With
 
                     Try
+                        DBconnection.Open()
                         cmd.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('Update Profile success!');</script>")
 

@@ -28,6 +28,7 @@ Public Class RegisterProduct
         ' This call must come after the connection is opened above. It reuses the same command and
         ' adds @username to it.
         GetCustomerID()
+        DBconnection.Close()
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -51,9 +52,8 @@ Public Class RegisterProduct
         If Page.IsValid Then
             Dim mySQL As String = String.Empty
             mySQL &= "INSERT INTO Product (Id, SerialNumber, Model,Date,CustomerID) "
-            mySQL &= "VALUES (@Id,@SerialNumber, @Model,@Date,@CustomerID)"
-            ' Disposing this Using block also disposes the page-level connection opened in
-            ' Page_Load.
+            mySQL &= "SELECT COALESCE(MAX(Id) + 1, @Id),@SerialNumber, @Model,@Date,@CustomerID FROM Product"
+            ' Disposing this Using block also disposes the page-level connection, reopened below.
             Using con As SqlConnection = DBconnection
                 Using cmd As New SqlCommand
                     With cmd
@@ -67,6 +67,7 @@ Public Class RegisterProduct
                         .Parameters.AddWithValue("@CustomerID", cId)
                     End With
                     Try
+                        DBconnection.Open()
                         cmd.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('register product success!');</script>")
                         txtSNumber.Text = ""

@@ -32,6 +32,7 @@ Public Class RegisterProduct1
         End If
 
         GetCustomerID()
+        DBconnection.Close()
 
     End Sub
 
@@ -63,7 +64,9 @@ Public Class RegisterProduct1
 
             CommandText += "INSERT INTO Product (Id, SerialNumber, Model,Date,CustomerID) "
 
-            CommandText += "VALUES (@Id,@SerialNumber, @Model,@Date,@CustomerID)"
+            ' The Id is taken in the insert itself (number only for an empty table), so two
+            ' registrations at once do not get the same Id.
+            CommandText += "SELECT COALESCE(MAX(Id) + 1, @Id),@SerialNumber, @Model,@Date,@CustomerID FROM Product"
 
             Using DBconnection
                 Using cmd As New SqlCommand()
@@ -81,6 +84,7 @@ Public Class RegisterProduct1
                     End With
 
                     Try
+                        DBconnection.Open()
                         cmd.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('register product success!');</script>")
                         ' The inputs are cleared only after a successful insert, so on an error

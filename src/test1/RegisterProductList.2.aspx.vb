@@ -15,6 +15,7 @@ Public Class RegisterProductList
         cmd.CommandText = "Select Product.Model,product.SerialNumber,Product.Date, Customer.FirstName,Customer.LastName from Product inner join Customer on Product.CustomerID=Customer.Id"
         users.DataSource = cmd.ExecuteReader
         users.DataBind()
+        DBconnection.Close()
     End Sub
 End Class
 End Namespace

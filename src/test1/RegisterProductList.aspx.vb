@@ -21,6 +21,7 @@ Public Class RegisterProductList1
         ' The reader is read during DataBind. This runs on every load, postbacks included.
         users.DataSource = cmd.ExecuteReader
         users.DataBind()
+        DBconnection.Close()
 
     End Sub
 

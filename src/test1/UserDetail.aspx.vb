@@ -111,7 +111,7 @@ Public Class UserDetail
 
                 Catch Ex As SqlException
 
-                    Response.Write("<script language=""javascript"">alert('" & Ex.Message.ToString() & "');</script>")
+                    Response.Write("<script language=""javascript"">alert('" & HttpUtility.JavaScriptStringEncode(Ex.Message.ToString()) & "');</script>")
 
                 Finally
 

@@ -4,7 +4,7 @@ Imports System.Configuration
 Namespace test1
 ''' <summary>
 ''' Staff page for adding an FAQ entry. Page_Load runs on every request, including the Save
-''' postback, so the next Id is read from the table at click time.
+''' postback; the insert itself takes the next Id from the table.
 ''' </summary>
 Public Class addFAQ
     Inherits System.Web.UI.Page
@@ -24,6 +24,7 @@ Public Class addFAQ
         Else
             number = cmd.ExecuteScalar + 1
         End If
+        DBconnection.Close()
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -35,9 +36,8 @@ Public Class addFAQ
         If Page.IsValid Then
             Dim mySQL As String = String.Empty
             mySQL &= "INSERT INTO FAQ (Id,Question, Solution, DateUpdate) "
-            mySQL &= "VALUES (@Id,@Question,@Solution, @DateUpdate)"
-            ' Disposing this Using block also disposes the page-level connection opened in
-            ' Page_Load.
+            mySQL &= "SELECT COALESCE(MAX(Id) + 1, @Id),@Question,@Solution, @DateUpdate FROM FAQ"
+            ' Disposing this Using block also disposes the page-level connection, reopened below.
             Using con As SqlConnection = DBconnection
                 Using cmd As New SqlCommand
                     With cmd
@@ -50,6 +50,7 @@ Public Class addFAQ
                         .Parameters.AddWithValue("@DateUpdate", DateTime.Now)
                     End With
                     Try
+                        DBconnection.Open()
                         cmd.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('FAQ add success!');</script>")
                         txtQuestion.Text = ""

@@ -11,15 +11,19 @@ Public Class viewFAQ
         Dim DBconnection As New SqlConnection(ConfigurationManager.ConnectionStrings("DefaultConnection").ConnectionString)
         Dim cmd As New SqlCommand
         DBconnection.Open()
-        cmd.Connection = DBconnection
-        cmd.CommandText = "Select * from FAQ where question=@question"
-        ' A missing question parameter becomes an empty string, so only rows with an empty
-        ' question can match.
-        cmd.Parameters.AddWithValue("@question", If(Question, String.Empty))
-        Sdr = cmd.ExecuteReader
-        ' The open reader is bound directly, so rows are read during DataBind.
-        Repeater1.DataSource = Sdr
-        Repeater1.DataBind()
+        Try
+            cmd.Connection = DBconnection
+            cmd.CommandText = "Select * from FAQ where question=@question"
+            ' A missing question parameter becomes an empty string, so only rows with an empty
+            ' question can match.
+            cmd.Parameters.AddWithValue("@question", If(Question, String.Empty))
+            Sdr = cmd.ExecuteReader
+            ' The open reader is bound directly, so rows are read during DataBind.
+            Repeater1.DataSource = Sdr
+            Repeater1.DataBind()
+        Finally
+            DBconnection.Close()
+        End Try
 
     End Sub
 End Class

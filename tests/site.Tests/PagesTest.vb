@@ -93,11 +93,11 @@ Public Class PagesTest
         Dim name As String = Nothing
         Dim b = NewCustomer(name)
         StringAssert.Contains("Update Profile success", b.Html)
-        ' a second profile for the same user is refused with the database's message
-        StringAssert.DoesNotContain("success", b.Click("btnSave", "txtFname", "X"))
-        StringAssert.Contains("UNIQUE", b.Html)
+        ' saving again updates the same profile
+        StringAssert.Contains("Update Profile success", b.Click("btnSave", "txtFname", "G" & name))
         b.Open("UserDetail.aspx")
-        StringAssert.Contains("1 Road", Row(b, "L" & name))
+        StringAssert.Contains("1 Road", Row(b, "G" & name))
+        StringAssert.DoesNotContain("F" & name, b.Html)
     End Sub
 
     <Test> Public Sub W05_EditOwnDetails()
