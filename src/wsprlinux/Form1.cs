@@ -313,7 +313,7 @@ namespace wsprlinux
 			//try to load last color scale setup 
 			try
 			{
-           // A TrackBar throws when Value is outside its range (gain 0..400, zero -5000..5000).
+           // A TrackBar throws when Value is outside its range (gain 1..400, zero -5000..5000).
            // For example, a stored maxcolval of 50000 lands in the catch, which centres both bars.
            tb_gain.Value = maxcolval/100;
            tb_zero.Value = zerocolval;
@@ -483,6 +483,7 @@ namespace wsprlinux
 			xsize = panel2.Size.Width;
 			ysize = panel2.Size.Height;
 
+			if (mb != null) mb.Dispose(); // the size radio buttons replace it
 			if(File.Exists (myFilePath ("pic.sav")))
 				 mb = new Bitmap(myFilePath ("pic.sav"));
 
@@ -642,6 +643,7 @@ namespace wsprlinux
 				insertPixelLine (g2);
 
 				g2.Dispose();
+				neubm.Dispose();
 
 			}
 			catch (Exception e) {Console.WriteLine("copyBm: " + e.ToString()); return;}
@@ -697,7 +699,7 @@ namespace wsprlinux
 				for(int i = average/2;i <(sizeHz * this.pixelPerHz) - average/2;i++)
 				{
 					saveya[i] = 0;
-					for(int k = -average/2;k < average/2;k++)
+					for(int k = -average/2;k <= average/2;k++)
 						saveya[i] += arr[i + k];
 					saveya[i] /= average;
 				}
@@ -1284,6 +1286,7 @@ namespace wsprlinux
 		{
          //Event-Handler anmelden !
 				proc_k9an.EnableRaisingEvents = true;
+				proc_k9an.SynchronizingObject = this; // decodeprocexit touches the controls: run it on the form's thread
 				proc_k9an.Exited += new EventHandler (decodeprocexit);
 				proc_k9an.StartInfo.FileName = myFilePath ("k9an-wsprd");
             
@@ -1318,8 +1321,8 @@ namespace wsprlinux
 		#region decodeWAV
 
 		/// <summary>
-		/// Called at seconds 2, 22 and 42. It picks a recording named wspr_YYMMDD_HHMM.wav whose
-		/// age has a Minutes component of at least 2, renames it with a dec_ prefix so that it is
+		/// Called at seconds 2, 22 and 42. It picks a recording named wspr_YYMMDD_HHMM.wav that is
+		/// at least 2 minutes old, renames it with a dec_ prefix so that it is
 		/// not picked again, and starts the decoder on it. At least two recordings must exist,
 		/// because the newest is still being written.
 		/// </summary>
@@ -1380,7 +1383,7 @@ namespace wsprlinux
 					int min = Convert.ToInt32 (fname.Substring(14,2));
 
 					DateTime dtw = new DateTime (jahr,monat,tag,std,min,0);
-					if ((dtt - dtw).Minutes >= 2)
+					if ((dtt - dtw).TotalMinutes >= 2)
 					{
 					  Wavname = fi[i];
 					  break;
@@ -1493,11 +1496,11 @@ namespace wsprlinux
 				 + dt.Hour.ToString().PadLeft(2,'0') + dt.Minute.ToString().PadLeft(2,'0') + ".wav";	
 			fn = myFilePath (fn);
 				
-			proc_fft.StartInfo.Arguments = fn;
+			proc_fft.StartInfo.Arguments = quoteArgument(fn);
 			Console.WriteLine ("fft: " + proc_fft.StartInfo.FileName + proc_fft.StartInfo.Arguments);
 			proc_fft.Start();
 
-			proc_arecord.StartInfo.Arguments = " -d 112 -f S16_LE -r 12000 -t wav " + fn;	
+			proc_arecord.StartInfo.Arguments = " -d 112 -f S16_LE -r 12000 -t wav " + quoteArgument(fn);	
 			Console.WriteLine ("arecord: " + proc_arecord.StartInfo.FileName + proc_arecord.StartInfo.Arguments);
             proc_arecord.Start();
 			}
@@ -2052,6 +2055,7 @@ namespace wsprlinux
 		/// </summary>
 		private void listBox3_DrawItem(object sender, System.Windows.Forms.DrawItemEventArgs e)
 		{
+			if (e.Index < 0) return; // an empty list is painted with no item
 
 			e.DrawBackground();
 			Graphics g = e.Graphics;
@@ -2308,8 +2312,8 @@ namespace wsprlinux
 
 			if (msgs.StartsWith ("#W")) 
 			{
-				// Setting Checked raises the radio buttons' CheckedChanged handlers, which send
-				// mode frames back to the board.
+				// Setting Checked raises the radio buttons' CheckedChanged handlers; the checked
+				// one sends its mode frame back to the board.
 				this.radioButton3.Checked = true; //On in WSPR Mode
 				this.radioButton2.Checked = false;
 				this.radioButton1.Checked = false;
@@ -2480,8 +2484,9 @@ namespace wsprlinux
 		private void setLocator()
 		{
 			// Only the first four locator characters are sent, after the prefix '2'.
-			string loc = tb_qthloc.Text.Trim().ToUpper().Substring(0,4);
-			ser.WriteSerialFrame ("2" + loc + "\n");
+			string loc = tb_qthloc.Text.Trim().ToUpper();
+			if (loc.Length < 4) return; // no locator yet ("" or "?"): setAll goes on with the rest
+			ser.WriteSerialFrame ("2" + loc.Substring(0,4) + "\n");
 		}
 
 		#endregion setLocator
@@ -2736,7 +2741,8 @@ namespace wsprlinux
 		private void radioButton2_CheckedChanged(object sender, System.EventArgs e)
 		{
          // After switching to F with the offset frequency, a second E frame sends dfreq alone, and
-         // that frame is the last one the board receives.
+         // that frame is the last one the board receives. Unchecking also lands here: nothing is sent.
+         if (!radioButton2.Checked) return;
          switchMode ('F');
 			setFrequency (dfreq); //without offset
 		}
@@ -2748,7 +2754,7 @@ namespace wsprlinux
         //OFF
 		private void radioButton1_CheckedChanged(object sender, System.EventArgs e)
 		{
-			switchMode ('O');
+			if (radioButton1.Checked) switchMode ('O');
 		}
 
 		#endregion radioButton1_CheckedChanged
@@ -2758,7 +2764,7 @@ namespace wsprlinux
         //WSPR
 		private void radioButton3_CheckedChanged(object sender, System.EventArgs e)
 		{
-         switchMode ('W');
+         if (radioButton3.Checked) switchMode ('W');
 		}
 
 		#endregion radioButton3_CheckedChanged
@@ -4195,6 +4201,7 @@ namespace wsprlinux
 			this.tb_gain.LargeChange = 20;
 			this.tb_gain.Location = new System.Drawing.Point(702, 374);
 			this.tb_gain.Maximum = 400;
+			this.tb_gain.Minimum = 1; // maxcolval divides every pixel value
 			this.tb_gain.Name = "tb_gain";
 			this.tb_gain.Size = new System.Drawing.Size(329, 29);
 			this.tb_gain.SmallChange = 10;

@@ -1,5 +1,5 @@
 /*
- * Pairs a call sign with a frequency, turning MHz text into hertz and dropping any fractional
+ * Pairs a call sign with a frequency, turning MHz text into hertz rounded to the nearest
  * hertz.
  */
 namespace wsprlinux
@@ -14,7 +14,7 @@ namespace wsprlinux
             call = c;
             double d = info.MyToDouble(q);
             d = d * 1.0E6;
-            qrgHz = (int)d;
+            qrgHz = (int)System.Math.Round(d);
         }
     }
 }

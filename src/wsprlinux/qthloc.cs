@@ -19,9 +19,9 @@ namespace wsprlinux
             public override string ToString()
             {
             return
-            Long.ToString("#.###") + (Long >= 0 ? "N" : "S") + " "
+            Lat.ToString("#.###") + (Lat >= 0 ? "N" : "S") + " "
             +
-            Lat.ToString("#.###") + (Lat >= 0 ? "E" : "W");
+            Long.ToString("#.###") + (Long >= 0 ? "E" : "W");
             }
 
             /// <summary>

@@ -347,6 +347,7 @@ namespace wsprlinux
 			if(cb == lastcmd)
 			{
 				txbuf.Dequeue();		//ok, dequeue the frame
+				lastcmd = 0;			//a late repeat of this reply confirms nothing more
 				txto = 0;				//send next
 			}
 		}

@@ -562,8 +562,8 @@ namespace wsprlinux{
             if(freq ==null || freq.Length <1 || freq.StartsWith("ALL")){
                 return (" ");
             }
-            // The first matching prefix wins, so 2200, 630 and 60 are tested before 2 and 6; the
-            // limits here are in kHz.
+            // The first matching prefix wins, so 2200, 630 and 60 are tested before 2m and 6, and
+            // 2m is not taken for 23cm; the limits here are in kHz.
             if (freq.StartsWith("2200")){ lowlimit = 100;  highlimit = 200; }
             else if (freq.StartsWith("630")){ lowlimit = 400;  highlimit = 600; }
             else if (freq.StartsWith("160")){ lowlimit = 1000;  highlimit = 2000; }
@@ -578,7 +578,7 @@ namespace wsprlinux{
             else if (freq.StartsWith("10")){ lowlimit = 27000;  highlimit = 30000; }
             else if (freq.StartsWith("6")){ lowlimit = 49000;  highlimit = 60000; }
             else if (freq.StartsWith("4")){ lowlimit = 65000;  highlimit = 100000; }
-            else if (freq.StartsWith("2")){ lowlimit = 140000;  highlimit = 150000; }
+            else if (freq.StartsWith("2m")){ lowlimit = 140000;  highlimit = 150000; }
             else if (freq.StartsWith("70")){ lowlimit = 400000;  highlimit = 500000; }
             else if (freq.StartsWith("23")){ lowlimit = 1000000;  highlimit = 1800000; }
 
@@ -836,7 +836,7 @@ namespace wsprlinux{
             itime = stimeTOitime(time);
             // For example, 14.097050 MHz gives 14097050 Hz; a non-numeric SNR, power or distance
             // makes Convert.ToInt32 throw.
-            qrgHz = (int)(1000000.0 * info.MyToDouble(qrg));
+            qrgHz = (int)Math.Round(1000000.0 * info.MyToDouble(qrg));
             snr = Convert.ToInt32(dbm);
             dBm = Convert.ToInt32(pwr_dbm);
             distance = Convert.ToInt32(dist);

@@ -89,6 +89,16 @@ namespace wsprlinux.Tests
         }
 
         [Test]
+        public void R6_ComparisonListPaintsWithNoItem()
+        {
+            var lb = Priv.Get<ListBox>(form, "listBox3");
+            using (var bm = new Bitmap(100, 20))
+            using (var g = Graphics.FromImage(bm))
+                Assert.DoesNotThrow(() => Priv.Call(form, "listBox3_DrawItem", lb,
+                    new DrawItemEventArgs(g, lb.Font, new Rectangle(0, 0, 100, 20), -1, DrawItemState.Focus)));
+        }
+
+        [Test]
         public void R7_MapButtonMarksTheReceivedLocators()
         {
             var web = Priv.Get<webthread>(form, "getweb");

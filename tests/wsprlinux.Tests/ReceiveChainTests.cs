@@ -113,6 +113,13 @@ namespace wsprlinux.Tests
                 // one reading of 100 % averaged over four: 25 % of the bar's 162
                 Assert.AreEqual(40, Priv.Get<ToolStripProgressBar>(form, "ts_progbar_wsprtx").Value);
 
+                // X-average 3: a flat stretch keeps its level, the peak spreads evenly to both sides
+                Priv.Get<ComboBox>(form, "cb_average").Text = "3";
+                Line(dir, i => i == 3040 || i == 3041 ? 2400 : 500);
+                Tick(form);
+                Assert.AreEqual(Color.FromArgb(102, 25, 0).ToArgb(), mb.GetPixel(330, 50).ToArgb());
+                Assert.AreEqual(mb.GetPixel(319, 50), mb.GetPixel(321, 50));
+
                 // the separator line of a new period reloads the spot list
                 File.WriteAllText(Path.Combine(dir, "ALL_WSPR.TXT"), "261218 1054   6 -15  0.2  14.097125  G4XYZ IO91 33  0     1    0\n");
                 Line(dir, i => 10000);
@@ -219,6 +226,7 @@ namespace wsprlinux.Tests
                 Assert.AreEqual(" AND qrg>12000000 AND qrg<15000000 ", freq("20m"));
                 Assert.AreEqual(" AND qrg>100000 AND qrg<200000 ", freq("2200m"));
                 Assert.AreEqual(" AND qrg>140000000 AND qrg<150000000 ", freq("2m"));
+                Assert.AreEqual(" AND qrg>1000000000 AND qrg<1800000000 ", freq(" 23cm 1296.500 MHz"));
             }
             finally { web.Stop(); }
         }

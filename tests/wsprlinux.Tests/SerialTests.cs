@@ -6,6 +6,7 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.IO.Ports;
+using System.Linq;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
@@ -236,6 +237,21 @@ namespace wsprlinux.Tests
             Assert.IsFalse(ser.IsReady());
             Receive("#%5\r");
             Assert.IsTrue(ser.IsReady());
+            // a late repeat of that reply, with the queue empty and then with a new frame not yet sent
+            Receive("#%5\r");
+            Priv.Get<TextBox>(form, "tb_interval").Text = "13";
+            Receive("#%5\r");
+            Assert.IsFalse(ser.IsReady());
+        }
+
+        [Test]
+        public void ModeSwitch_FromTuningSendsOnlyTheNewMode()
+        {
+            Priv.Get<RadioButton>(form, "radioButton2").Checked = true;
+            var txbuf = Priv.Get<Queue<byte[]>>(Priv.Get<serial>(form, "ser"), "txbuf");
+            txbuf.Clear();
+            Priv.Get<RadioButton>(form, "radioButton3").Checked = true;
+            CollectionAssert.AreEqual(new[] { (byte)'W' }, txbuf.Select(f => f[5]));
         }
 
         [Test]
