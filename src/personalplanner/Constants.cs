@@ -31,8 +31,8 @@ namespace personalplanner
 		public static String CONFIG_PASSWORD = "Password";
 		public static String CONFIG_EXIT_CONFIRMATION = "Exit";
 		public static String CONFIG_LOGOUT_CONFIRMATION = "Logout";
-		public static String XMLFILE1_NAME = "schema.XML";
-		public static String XMLFILE2_NAME = "db.XML";
+		public static String XMLSCHEMA_FILE_NAME = "schema.XML";
+		public static String XMLDB_FILE_NAME = "db.XML";
 
 		
 				

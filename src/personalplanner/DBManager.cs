@@ -23,13 +23,13 @@ namespace personalplanner
 		
 		DBManager()
 		{
-			if(!File.Exists(Constants.XMLFILE1_NAME) || !File.Exists(Constants.XMLFILE2_NAME))
+			if(!File.Exists(Constants.XMLSCHEMA_FILE_NAME) || !File.Exists(Constants.XMLDB_FILE_NAME))
 				Tabele.CreateDB();
 			set=new DataSet();
-			set.ReadXmlSchema(Constants.XMLFILE1_NAME);
+			set.ReadXmlSchema(Constants.XMLSCHEMA_FILE_NAME);
 			// As in Tabele.CreateDB: an objective may name a group that is not stored.
 			set.EnforceConstraints=false;
-			set.ReadXml(Constants.XMLFILE2_NAME);
+			set.ReadXml(Constants.XMLDB_FILE_NAME);
 			objectives=set.Tables[Constants.TABLE_OBJECTIVES];
 			timeInterval=set.Tables[Constants.TABLE_TIMEINTERVAL];
 			config=set.Tables[Constants.TABLE_CONFIG];
@@ -48,7 +48,7 @@ namespace personalplanner
 		void Save()
 		{
 			set.AcceptChanges();
-			set.WriteXml(Constants.XMLFILE2_NAME);
+			set.WriteXml(Constants.XMLDB_FILE_NAME);
 		}
 		
 		/// <summary>

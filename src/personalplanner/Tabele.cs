@@ -88,8 +88,8 @@ namespace personalplanner
             DataRelation relation = new DataRelation("rel", colTIID, colTimeInterval_ID);
             set.Relations.Add(relation);
             set.AcceptChanges();
-            set.WriteXmlSchema(Constants.XMLFILE1_NAME);
-            set.WriteXml(Constants.XMLFILE2_NAME);
+            set.WriteXmlSchema(Constants.XMLSCHEMA_FILE_NAME);
+            set.WriteXml(Constants.XMLDB_FILE_NAME);
            
         }
 
