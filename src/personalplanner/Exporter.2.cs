@@ -32,7 +32,7 @@ namespace personalplanner
 				//If it's Lifetime
 				if(myObjectivesManagersCollection[i].Day.Equals(false) && myObjectivesManagersCollection[i].Month.Equals(false) && myObjectivesManagersCollection[i].Year.Equals(false) )
 				{
-					myFileToWrite += string.Format("<h1>Lifetime: </h1>");
+					myFileToWrite += "<h1>Lifetime: </h1>";
 				}
 					//Or is not a Lifetime
 				else
@@ -42,15 +42,15 @@ namespace personalplanner
 					// heading.
 					if (isBetween && myObjectivesManagersCollection[i].Day.Equals(true) && myObjectivesManagersCollection[i].Month.Equals(true) && myObjectivesManagersCollection[i].Year.Equals(true) )
 					{
-						myFileToWrite += string.Format("<h3>Day: ") + myObjectivesManagersCollection[i].Date.ToLongDateString() + "</h3>";
+						myFileToWrite += "<h3>Day: " + myObjectivesManagersCollection[i].Date.ToLongDateString() + "</h3>";
 					}
 					else if (isBetween && myObjectivesManagersCollection[i].Day.Equals(false) && myObjectivesManagersCollection[i].Month.Equals(true) && myObjectivesManagersCollection[i].Year.Equals(true) )
 					{
-						myFileToWrite += string.Format("<h2>Month: ") + myObjectivesManagersCollection[i].Date.Month.ToString() + " " + myObjectivesManagersCollection[i].Date.Year.ToString() + "</h2>";
+						myFileToWrite += "<h2>Month: " + myObjectivesManagersCollection[i].Date.Month.ToString() + " " + myObjectivesManagersCollection[i].Date.Year.ToString() + "</h2>";
 					}
 					else if (isBetween && myObjectivesManagersCollection[i].Day.Equals(false) && myObjectivesManagersCollection[i].Month.Equals(false) && myObjectivesManagersCollection[i].Year.Equals(true) )
 					{
-						myFileToWrite += string.Format("<h1>Year: ") + myObjectivesManagersCollection[i].Date.Year.ToString() + "</h1>";
+						myFileToWrite += "<h1>Year: " + myObjectivesManagersCollection[i].Date.Year.ToString() + "</h1>";
 					}
 				}
 

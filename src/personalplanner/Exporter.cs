@@ -13,7 +13,7 @@ namespace personalplanner
 	public class Exporter
 	{
 		public static void ExportToHTML(DateTime startDate, DateTime endDate, StreamWriter htmlFile){
-			String tmp = "";
+			String html = "";
 			ObjectivesManagersCollection ObjectivesManagers_collection;
 			ObjectivesManagers_collection=DBManager.Instance.GetAllObjectivesManagers();
 			for(int i = 0; i < ObjectivesManagers_collection.Count; i ++){
@@ -21,33 +21,33 @@ namespace personalplanner
 				// need the group to fall inside the range.
 				bool isBetween = Utils.MyDayIsBetween(startDate, endDate, ObjectivesManagers_collection[i].Date, ObjectivesManagers_collection[i].Day,ObjectivesManagers_collection[i].Month, ObjectivesManagers_collection[i].Year);
 				if(!isBetween) continue;
-				tmp = "<html><head><title> Personal Planner </title></head><body>";
+				html = "<html><head><title> Personal Planner </title></head><body>";
 			//If lifetime
 				if( (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(false)) && (ObjectivesManagers_collection[i].Year.Equals(false))){
-					tmp += String.Format("<h1>Lifetime: </h1>");
+					html += "<h1>Lifetime: </h1>";
 				}
 			//If day
 				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(true) ) && (ObjectivesManagers_collection[i].Month.Equals(true) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
-					tmp += String.Format("<h3>Day: ")+ObjectivesManagers_collection[i].Date.ToLongDateString()+"</h3>";
+					html += "<h3>Day: "+ObjectivesManagers_collection[i].Date.ToLongDateString()+"</h3>";
 				}		
 			//If month
 				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(true) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
 					// The month heading shows the numeric month, not its name, followed by the
 					// year.
-					tmp += String.Format("<h2>Month: ")+ObjectivesManagers_collection[i].Date.Month.ToString()+" "+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h2>";		
+					html += "<h2>Month: "+ObjectivesManagers_collection[i].Date.Month.ToString()+" "+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h2>";		
 				}		
 			//If year
 				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(false) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
-					tmp += String.Format("<h1>Year: ")+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h1>";		
+					html += "<h1>Year: "+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h1>";		
 				}
 				// The objective list is written for every group in the range, including groups
 				// that match no heading.
-				tmp += "<ul>";
+				html += "<ul>";
 				foreach( Objective objective in ObjectivesManagers_collection[i].MyObjectivesCollection){
-					tmp +="<li>"+objective.Text+"</li>";
+					html +="<li>"+objective.Text+"</li>";
 				}
-				tmp +="</ul></body></html>";
-				htmlFile.WriteLine(tmp);
+				html +="</ul></body></html>";
+				htmlFile.WriteLine(html);
 			}
 			htmlFile.Close();
 		}
