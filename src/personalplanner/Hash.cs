@@ -47,14 +47,7 @@ namespace personalplanner
 
         public Hash(string serviceProviderName)
         {
-            try
-            {
-                mCryptoService = (HashAlgorithm)CryptoConfig.CreateFromName(serviceProviderName.ToUpper());
-            }
-            catch
-            {
-                throw;
-            }
+            mCryptoService = (HashAlgorithm)CryptoConfig.CreateFromName(serviceProviderName.ToUpper());
         }
 
         public virtual string Encrypt(string plainText)

@@ -113,16 +113,16 @@ namespace personalplanner
 		/// </summary>
 		public void DeleteObjective(int id)
 		{
-			Objective g=null;
-			foreach( Objective obj2 in myobjectivescollection)
+			Objective found=null;
+			foreach( Objective obj in myobjectivescollection)
 			{
-				if(obj2.Id==(id))
+				if(obj.Id==id)
 				{
-					g=obj2;
+					found=obj;
 				}
 			}
-			if(g!=null)
-				MyObjectivesCollection.Remove(g);
+			if(found!=null)
+				MyObjectivesCollection.Remove(found);
 		}
 		
 		/// <summary>

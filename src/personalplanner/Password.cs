@@ -1,6 +1,5 @@
 using System;
 using System.Security.Cryptography;
-using personalplanner;
 
 namespace personalplanner
 {
@@ -45,9 +44,7 @@ namespace personalplanner
             if (colon > 0)
                 myHashedPassword = oldpasshash.Substring(0, colon + 1) + Convert.ToBase64String(new Rfc2898DeriveBytes(password, Convert.FromBase64String(oldpasshash.Substring(0, colon)), 10000).GetBytes(64));
 
-            if (oldpasshash.Equals(myHashedPassword))
-                return true;
-            else return false;
+            return oldpasshash.Equals(myHashedPassword);
         }
 
     }

@@ -99,7 +99,7 @@ namespace personalplanner
 			Associations.Add(REGKEY_SHOW_DIALOG_AT_CANCEL, IMPLICIT_SHOW_DIALOG_AT_CANCEL.ToString());
 			// Defaults are kept as strings ("True"/"False") so the bool and string accessors can
 			// share one table.
-			Associations.Add(REGKEY_COMPRESSION, IMPLICIT_COMPRESSION.ToString());
+			Associations.Add(REGKEY_COMPRESSION, IMPLICIT_COMPRESSION);
 
 			
 		}
@@ -124,8 +124,7 @@ namespace personalplanner
 			RegistryPermission permission = new RegistryPermission(RegistryPermissionAccess.Write, @"HKEY_CURRENT_USER\" + regPath);
 			permission.Demand();
 
-			RegistryKey key = null;
-			key = Registry.CurrentUser.CreateSubKey(regPath);
+			RegistryKey key = Registry.CurrentUser.CreateSubKey(regPath);
 			key.SetValue(REGKEY_APPLICATION_DIRECTORY, Application.StartupPath);
 			key.SetValue(REGKEY_SKINS_DIRECTORY, IMPLICIT_SKINS_DIRECTORY);
 
