@@ -11,10 +11,10 @@ internal sealed class _SmallBasicProgram
 {
     static Primitive newline;
     static Primitive shortcuts;
-    static Primitive shortcuts2;
+    static Primitive user_shortcuts;
     static Primitive folders;
     static Primitive i;
-    static Primitive folders1;
+    static Primitive subfolder_shortcuts;
     static Primitive output_folder;
     static Primitive icons;
     static Primitive applybutton;
@@ -35,11 +35,11 @@ internal sealed class _SmallBasicProgram
         // Character code 10 starts each new line in the running log.
         newline = Text.GetCharacter(10);
         // The machine-wide Start menu. Only files directly in this folder are listed here;
-        // subfolders are handled through folders1.
+        // subfolders are handled through subfolder_shortcuts.
         shortcuts = File.GetFiles("C:\\ProgramData\\Microsoft\\Windows\\Start Menu\\Programs");
         // The per-user Start menu under the AppData folder, processed in a second pass after the
         // machine-wide list.
-        shortcuts2 = File.GetFiles(LDFile.AppDataFolder + "\\Microsoft\\Windows\\Start Menu\\Programs");
+        user_shortcuts = File.GetFiles(LDFile.AppDataFolder + "\\Microsoft\\Windows\\Start Menu\\Programs");
         folders = File.GetDirectories(LDFile.AppDataFolder + "\\Microsoft\\Windows\\Start Menu\\Programs");
         folders = LDFile.GetAllDirectories(LDFile.AppDataFolder + "\\Microsoft\\Windows\\Start Menu\\Programs");
         i = 1;
@@ -50,7 +50,7 @@ internal sealed class _SmallBasicProgram
             if (!Primitive.ConvertToBoolean(i <= Array.GetItemCount(folders))) {
                 break;
             }
-            folders1 = Primitive.SetArrayValue(Primitive.GetArrayValue(File.GetFiles(Primitive.GetArrayValue(folders, i)), 1), folders1, i);
+            subfolder_shortcuts = Primitive.SetArrayValue(Primitive.GetArrayValue(File.GetFiles(Primitive.GetArrayValue(folders, i)), 1), subfolder_shortcuts, i);
             TextWindow.WriteLine(Primitive.GetArrayValue(folders, i));
             i += 1;
         }
@@ -78,7 +78,7 @@ internal sealed class _SmallBasicProgram
     }
     /// <summary>
     /// Runs three identical passes, over the machine-wide shortcuts, the per-user shortcuts and
-    /// folders1, and writes one output shortcut per entry.
+    /// subfolder_shortcuts, and writes one output shortcut per entry.
     /// </summary>
     internal static void applyicons()
     {
@@ -124,52 +124,52 @@ internal sealed class _SmallBasicProgram
         i = 1;
         while (true)
         {
-            if (!Primitive.ConvertToBoolean(i <= Array.GetItemCount(shortcuts2))) {
+            if (!Primitive.ConvertToBoolean(i <= Array.GetItemCount(user_shortcuts))) {
                 break;
             }
             oldlog = Controls.GetTextBoxText(feedback);
-            target = LDShell.ShellLinkGet(Primitive.GetArrayValue(shortcuts2, i), "Target");
-            args = LDShell.ShellLinkGet(Primitive.GetArrayValue(shortcuts2, i), "Args");
-            folder = LDShell.ShellLinkGet(Primitive.GetArrayValue(shortcuts2, i), "Folder");
-            desc = LDShell.ShellLinkGet(Primitive.GetArrayValue(shortcuts2, i), "Desc");
-            hotkey = LDShell.ShellLinkGet(Primitive.GetArrayValue(shortcuts2, i), "HotKey");
-            style = LDShell.ShellLinkGet(Primitive.GetArrayValue(shortcuts2, i), "Style");
+            target = LDShell.ShellLinkGet(Primitive.GetArrayValue(user_shortcuts, i), "Target");
+            args = LDShell.ShellLinkGet(Primitive.GetArrayValue(user_shortcuts, i), "Args");
+            folder = LDShell.ShellLinkGet(Primitive.GetArrayValue(user_shortcuts, i), "Folder");
+            desc = LDShell.ShellLinkGet(Primitive.GetArrayValue(user_shortcuts, i), "Desc");
+            hotkey = LDShell.ShellLinkGet(Primitive.GetArrayValue(user_shortcuts, i), "HotKey");
+            style = LDShell.ShellLinkGet(Primitive.GetArrayValue(user_shortcuts, i), "Style");
             if (Primitive.ConvertToBoolean(LDFile.Exists(icons + LDFile.GetFile(target) + ".ico"))) {
                 icon = icons + LDFile.GetFile(target) + ".ico";
-                Controls.SetTextBoxText(feedback, oldlog + newline + "Applied icon for " + LDFile.GetFile(Primitive.GetArrayValue(shortcuts2, i)));
+                Controls.SetTextBoxText(feedback, oldlog + newline + "Applied icon for " + LDFile.GetFile(Primitive.GetArrayValue(user_shortcuts, i)));
             }
             else {
-                icon = LDShell.ShellLinkGet(Primitive.GetArrayValue(shortcuts2, i), "Icon");
-                Controls.SetTextBoxText(feedback, oldlog + newline + "Keeping default icon for " + LDFile.GetFile(Primitive.GetArrayValue(shortcuts2, i)));
+                icon = LDShell.ShellLinkGet(Primitive.GetArrayValue(user_shortcuts, i), "Icon");
+                Controls.SetTextBoxText(feedback, oldlog + newline + "Keeping default icon for " + LDFile.GetFile(Primitive.GetArrayValue(user_shortcuts, i)));
             }
-            LDShell.ShellLink(output_folder + LDFile.GetFile(Primitive.GetArrayValue(shortcuts2, i)) + ".lnk", target);
-            LDShell.ShellLinkSet(output_folder + LDFile.GetFile(Primitive.GetArrayValue(shortcuts2, i)) + ".lnk", target, args, folder, desc, icon, hotkey, style);
+            LDShell.ShellLink(output_folder + LDFile.GetFile(Primitive.GetArrayValue(user_shortcuts, i)) + ".lnk", target);
+            LDShell.ShellLinkSet(output_folder + LDFile.GetFile(Primitive.GetArrayValue(user_shortcuts, i)) + ".lnk", target, args, folder, desc, icon, hotkey, style);
             counter += 1;
             i += 1;
         }
         i = 1;
         while (true)
         {
-            if (!Primitive.ConvertToBoolean(i <= Array.GetItemCount(folders1))) {
+            if (!Primitive.ConvertToBoolean(i <= Array.GetItemCount(subfolder_shortcuts))) {
                 break;
             }
             oldlog = Controls.GetTextBoxText(feedback);
-            target = LDShell.ShellLinkGet(Primitive.GetArrayValue(folders1, i), "Target");
-            args = LDShell.ShellLinkGet(Primitive.GetArrayValue(folders1, i), "Args");
-            folder = LDShell.ShellLinkGet(Primitive.GetArrayValue(folders1, i), "Folder");
-            desc = LDShell.ShellLinkGet(Primitive.GetArrayValue(folders1, i), "Desc");
-            hotkey = LDShell.ShellLinkGet(Primitive.GetArrayValue(folders1, i), "HotKey");
-            style = LDShell.ShellLinkGet(Primitive.GetArrayValue(folders1, i), "Style");
+            target = LDShell.ShellLinkGet(Primitive.GetArrayValue(subfolder_shortcuts, i), "Target");
+            args = LDShell.ShellLinkGet(Primitive.GetArrayValue(subfolder_shortcuts, i), "Args");
+            folder = LDShell.ShellLinkGet(Primitive.GetArrayValue(subfolder_shortcuts, i), "Folder");
+            desc = LDShell.ShellLinkGet(Primitive.GetArrayValue(subfolder_shortcuts, i), "Desc");
+            hotkey = LDShell.ShellLinkGet(Primitive.GetArrayValue(subfolder_shortcuts, i), "HotKey");
+            style = LDShell.ShellLinkGet(Primitive.GetArrayValue(subfolder_shortcuts, i), "Style");
             if (Primitive.ConvertToBoolean(LDFile.Exists(icons + LDFile.GetFile(target) + ".ico"))) {
                 icon = icons + LDFile.GetFile(target) + ".ico";
-                Controls.SetTextBoxText(feedback, oldlog + newline + "Applied icon for " + LDFile.GetFile(Primitive.GetArrayValue(folders1, i)));
+                Controls.SetTextBoxText(feedback, oldlog + newline + "Applied icon for " + LDFile.GetFile(Primitive.GetArrayValue(subfolder_shortcuts, i)));
             }
             else {
-                icon = LDShell.ShellLinkGet(Primitive.GetArrayValue(folders1, i), "Icon");
-                Controls.SetTextBoxText(feedback, oldlog + newline + "Keeping default icon for " + LDFile.GetFile(Primitive.GetArrayValue(folders1, i)));
+                icon = LDShell.ShellLinkGet(Primitive.GetArrayValue(subfolder_shortcuts, i), "Icon");
+                Controls.SetTextBoxText(feedback, oldlog + newline + "Keeping default icon for " + LDFile.GetFile(Primitive.GetArrayValue(subfolder_shortcuts, i)));
             }
-            LDShell.ShellLink(output_folder + LDFile.GetFile(Primitive.GetArrayValue(folders1, i)) + ".lnk", target);
-            LDShell.ShellLinkSet(output_folder + LDFile.GetFile(Primitive.GetArrayValue(folders1, i)) + ".lnk", target, args, folder, desc, icon, hotkey, style);
+            LDShell.ShellLink(output_folder + LDFile.GetFile(Primitive.GetArrayValue(subfolder_shortcuts, i)) + ".lnk", target);
+            LDShell.ShellLinkSet(output_folder + LDFile.GetFile(Primitive.GetArrayValue(subfolder_shortcuts, i)) + ".lnk", target, args, folder, desc, icon, hotkey, style);
             counter += 1;
             i += 1;
         }

@@ -15,7 +15,7 @@ namespace shortcut.Tests
         const string Menu = "Microsoft/Windows/Start Menu/Programs/";
 
         // S1: shortcuts from the machine-wide menu, the per-user menu and per-user subfolders, the
-        // first of them empty: its entry of folders1 is missing, so item 1 reads as "" and the
+        // first of them empty: its entry of subfolder_shortcuts is missing, so item 1 reads as "" and the
         // last subfolder's shortcut is left out. A subfolder gives its first shortcut by name.
         [Test]
         public void ApplyCopiesEachShortcutWithItsIconAndCountsThem()
