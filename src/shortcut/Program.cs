@@ -1,4 +1,4 @@
-// The start the compiled program lacks: it only has _Main.
+// The entry point: runs the program's _Main.
 static class Program
 {
     static void Main() => _SmallBasicProgram._Main();
