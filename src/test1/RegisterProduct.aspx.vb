@@ -1,39 +1,34 @@
-Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
 Imports System.Configuration
 
 Namespace test1
-Public Class RegisterProduct1
+Public Class RegisterProduct
     Inherits System.Web.UI.Page
 
     Dim DBconnection As New SqlConnection(ConfigurationManager.ConnectionStrings("DefaultConnection").ConnectionString)
     Dim cmd As New SqlCommand
-    Dim number As Integer
-    Dim cId As Integer
+    Dim number, cId As Integer
     ''' <summary>
-    ''' Set once per page instance. GetCustomerID uses it to find the Customer row.
+    ''' The user name is read when the page instance is created, before Page_Load runs.
     ''' </summary>
-    Dim userName As String = User.Identity.Name.ToString
+    Dim userName As String = User.Identity.Name.ToString()
 
-    ''' <summary>
-    ''' Both the next Product Id and the customer's Id are loaded here. Load precedes
-    ''' btnRegister_Click, so that handler can rely on number and cId.
-    ''' </summary>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         DBconnection.Open()
         cmd.Connection = DBconnection
         cmd.CommandText = "Select Max(Id) from Product"
-        ' An empty Product table gives NULL, so the first product gets Id 0. Otherwise the next Id
-        ' is Max(Id) + 1.
+
+        ' An empty Product table gives DBNull and Id 0. Otherwise the Id is max plus one; with a
+        ' largest Id of 12 the new row gets 13.
         If (IsDBNull(cmd.ExecuteScalar)) Then
             number = 0
         Else
             number = cmd.ExecuteScalar + 1
         End If
-
+        ' This call must come after the connection is opened above. It reuses the same command and
+        ' adds @username to it.
         GetCustomerID()
         DBconnection.Close()
-
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -42,65 +37,48 @@ Public Class RegisterProduct1
     End Sub
 
     ''' <summary>
-    ''' Reuses the command and the connection opened in Page_Load. Clearing the parameters removes
-    ''' any left from an earlier query on the same command.
+    ''' Stores the signed-in user's Customer id in cId for the insert. If no customer row matches,
+    ''' ExecuteScalar returns Nothing, which converts to 0.
     ''' </summary>
     Function GetCustomerID()
-
         cmd.Connection = DBconnection
         cmd.CommandText = "Select id from Customer where username=@username"
-        cmd.Parameters.Clear()
         cmd.Parameters.AddWithValue("@username", userName)
-        ' With no Customer row for this user, ExecuteScalar returns Nothing, and VB converts that
-        ' to 0.
-        cId = cmd.ExecuteScalar()
+        cId = cmd.ExecuteScalar
         Return cId
-
     End Function
+
     Private Sub btnRegister_Click(sender As Object, e As EventArgs) Handles btnRegister.Click
-        If (Page.IsValid) Then
-
-            Dim CommandText As [String] = [String].Empty
-
-            CommandText += "INSERT INTO Product (Id, SerialNumber, Model,Date,CustomerID) "
-
-            ' The Id is taken in the insert itself (number only for an empty table), so two
-            ' registrations at once do not get the same Id.
-            CommandText += "SELECT COALESCE(MAX(Id) + 1, @Id),@SerialNumber, @Model,@Date,@CustomerID FROM Product"
-
-            Using DBconnection
-                Using cmd As New SqlCommand()
+        If Page.IsValid Then
+            Dim mySQL As String = String.Empty
+            mySQL &= "INSERT INTO Product (Id, SerialNumber, Model,Date,CustomerID) "
+            mySQL &= "SELECT COALESCE(MAX(Id) + 1, @Id),@SerialNumber, @Model,@Date,@CustomerID FROM Product"
+            ' Disposing this Using block also disposes the page-level connection, reopened below.
+            Using con As SqlConnection = DBconnection
+                Using cmd As New SqlCommand
                     With cmd
                         .Connection = DBconnection
                         .CommandType = CommandType.Text
-                        .CommandText = CommandText
+                        .CommandText = mySQL
                         .Parameters.AddWithValue("@id", number)
                         .Parameters.AddWithValue("@SerialNumber", txtSNumber.Text)
                         .Parameters.AddWithValue("@Model", Model.Text)
-                        ' Server local time at the moment of registration.
                         .Parameters.AddWithValue("@Date", DateTime.Now)
                         .Parameters.AddWithValue("@CustomerID", cId)
-
                     End With
-
                     Try
                         DBconnection.Open()
                         cmd.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('register product success!');</script>")
-                        ' The inputs are cleared only after a successful insert, so on an error
-                        ' they stay for correction.
                         txtSNumber.Text = ""
                         Model.Text = ""
                     Catch ex As SqlException
-
                         ErrorMessage.Text = ex.Message.ToString()
-
                     Finally
                         DBconnection.Close()
                     End Try
                 End Using
             End Using
-
         End If
     End Sub
 End Class

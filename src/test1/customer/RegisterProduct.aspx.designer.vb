@@ -3,7 +3,7 @@ Option Explicit On
 
 
 Namespace test1
-Partial Public Class RegisterProduct
+Partial Public Class RegisterProduct1
 
     '''<summary>
     '''ErrorMessage control.
