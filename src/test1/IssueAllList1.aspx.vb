@@ -21,8 +21,8 @@ Public Class IssueAllList1
         cmd.CommandText = "Select * from Issue"
 
 
-        users.DataSource = cmd.ExecuteReader
-        users.DataBind()
+        issues.DataSource = cmd.ExecuteReader
+        issues.DataBind()
 
         DBconnection.Close()
 

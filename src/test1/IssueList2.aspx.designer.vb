@@ -6,12 +6,12 @@ Namespace test1
 Partial Public Class IssueList2
 
     '''<summary>
-    '''users control.
+    '''issues control.
     '''</summary>
     '''<remarks>
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents users As Global.System.Web.UI.WebControls.Repeater
+    Protected WithEvents issues As Global.System.Web.UI.WebControls.Repeater
 End Class
 End Namespace

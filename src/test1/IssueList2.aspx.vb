@@ -26,8 +26,8 @@ Public Class IssueList2
 
 
 
-        users.DataSource = cmd.ExecuteReader
-        users.DataBind()
+        issues.DataSource = cmd.ExecuteReader
+        issues.DataBind()
 
         DBconnection.Close()
 

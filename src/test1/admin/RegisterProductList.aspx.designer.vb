@@ -6,12 +6,12 @@ Namespace test1
 Partial Public Class RegisterProductList
 
     '''<summary>
-    '''users control.
+    '''products control.
     '''</summary>
     '''<remarks>
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents users As Global.System.Web.UI.WebControls.Repeater
+    Protected WithEvents products As Global.System.Web.UI.WebControls.Repeater
 End Class
 End Namespace

@@ -13,8 +13,8 @@ Public Class RegisterProductList
         ' Because of the inner join, only products whose CustomerID matches a Customer row are
         ' listed.
         cmd.CommandText = "Select Product.Model,product.SerialNumber,Product.Date, Customer.FirstName,Customer.LastName from Product inner join Customer on Product.CustomerID=Customer.Id"
-        users.DataSource = cmd.ExecuteReader
-        users.DataBind()
+        products.DataSource = cmd.ExecuteReader
+        products.DataBind()
         DBconnection.Close()
     End Sub
 End Class

@@ -15,8 +15,8 @@ Public Class IssueList1
         cmd.CommandText = "Select * from Issue Where Status='Open'And Author=@Author"
         cmd.Parameters.AddWithValue("@Author", User.Identity.Name)
 
-        users.DataSource = cmd.ExecuteReader
-        users.DataBind()
+        issues.DataSource = cmd.ExecuteReader
+        issues.DataBind()
         DBconnection.Close()
 
     End Sub

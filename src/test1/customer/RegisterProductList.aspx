@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" MasterPageFile="~/customer/Site.Master" Inherits="test1.RegisterProductList1" %>
 <asp:Content ContentPlaceHolderID="MainContent2" runat="server">
     <h2>My products</h2>
-    <asp:Repeater ID="users" runat="server">
+    <asp:Repeater ID="products" runat="server">
         <HeaderTemplate><table><tr><th>Model</th><th>Serial number</th><th>Date</th><th>First name</th><th>Last name</th></tr></HeaderTemplate>
         <ItemTemplate><tr><td><%# Eval("Model") %></td><td><%# Eval("SerialNumber") %></td><td><%# Eval("Date") %></td><td><%# Eval("FirstName") %></td><td><%# Eval("LastName") %></td></tr></ItemTemplate>
         <FooterTemplate></table></FooterTemplate>

@@ -19,8 +19,8 @@ Public Class RegisterProductList1
         cmd.Parameters.Clear()
         cmd.Parameters.AddWithValue("@username", User.Identity.Name)
         ' The reader is read during DataBind. This runs on every load, postbacks included.
-        users.DataSource = cmd.ExecuteReader
-        users.DataBind()
+        products.DataSource = cmd.ExecuteReader
+        products.DataBind()
         DBconnection.Close()
 
     End Sub

@@ -16,8 +16,8 @@ Public Class IssueAllList
         DBconnection.Open()
         cmd.Connection = DBconnection
         cmd.CommandText = "Select * from Issue"
-        users.DataSource = cmd.ExecuteReader()
-        users.DataBind()
+        issues.DataSource = cmd.ExecuteReader()
+        issues.DataBind()
         DBconnection.Close()
     End Sub
 

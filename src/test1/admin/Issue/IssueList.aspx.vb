@@ -16,8 +16,8 @@ Public Class IssueList
         DBconnection.Open()
         cmd.Connection = DBconnection
         cmd.CommandText = "Select * from Issue Where Status='Open'"
-        users.DataSource = cmd.ExecuteReader()
-        users.DataBind()
+        issues.DataSource = cmd.ExecuteReader()
+        issues.DataBind()
         DBconnection.Close()
     End Sub
 
