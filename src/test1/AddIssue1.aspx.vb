@@ -27,7 +27,7 @@ Public Class AddIssue1
             sqlQuery += "INSERT INTO Issue (Id,Subject, Description, Author,Date,status) "
             sqlQuery += "SELECT COALESCE(MAX(Id) + 1, @Id),@Subject,@Description, @Author,@Date,@status FROM Issue"
 
-            Using connection As SqlConnection = DBconnection
+            Using DBconnection
                 Using command As New SqlCommand()
                     With command
                         .Connection = DBconnection
@@ -49,7 +49,7 @@ Public Class AddIssue1
                         txtSubject.Text = ""
                         txtDesc.Text = ""
                     Catch ex As SqlException
-                        ErrorMessage.Text = ex.Message.ToString()
+                        ErrorMessage.Text = ex.Message
                     Finally
                         '' always close db connection
 

@@ -31,7 +31,7 @@ Public Class AddIssue2
         sSQL += "INSERT INTO Issue (Id,Subject, Description, Author,Date,status) "
         sSQL += "SELECT COALESCE(MAX(Id) + 1, @Id),@Subject,@Description, @Author,@Date,@status FROM Issue"
 
-        If Me.Page.IsValid = True Then
+        If Page.IsValid Then
             Using DBconnection
                 Using command = New SqlCommand
                     With command
@@ -58,7 +58,7 @@ Public Class AddIssue2
                         txtDesc.Text = ""
 
                     Catch objException As SqlException
-                        ErrorMessage.Text = objException.Message.ToString
+                        ErrorMessage.Text = objException.Message
                     Finally
                         ' always close database
                         DBconnection.Close()

@@ -43,7 +43,7 @@ Public Class IssueDetail1
             sqlQuery += "INSERT INTO IssueReply (Id,Message, PersonReply, DateReply,IssueID) "
             sqlQuery += "SELECT COALESCE(MAX(Id) + 1, @Id),@Message,@PersonReply, @DateReply,@IssueID FROM IssueReply"
 
-            Using connection As SqlConnection = DBconnection
+            Using DBconnection
                 Using command As New SqlCommand()
                     With command
                         .Connection = DBconnection
@@ -66,7 +66,7 @@ Public Class IssueDetail1
                         txtMsg.Text = ""
                         Response.Redirect(Request.RawUrl)
                     Catch ex As SqlException
-                        ErrorMessage.Text = ex.Message.ToString()
+                        ErrorMessage.Text = ex.Message
                     Finally
                         '' always close db connection
 

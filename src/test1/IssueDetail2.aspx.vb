@@ -50,7 +50,7 @@ Public Class IssueDetail2
         sSQL += "INSERT INTO IssueReply (Id,Message, PersonReply, DateReply,IssueID) "
         sSQL += "SELECT COALESCE(MAX(Id) + 1, @Id),@Message,@PersonReply, @DateReply,@IssueID FROM IssueReply"
 
-        If Me.Page.IsValid = True Then
+        If Page.IsValid Then
             Using DBconnection
                 Using command = New SqlCommand
                     With command
@@ -75,7 +75,7 @@ Public Class IssueDetail2
                         Response.Redirect(Request.RawUrl)
 
                     Catch objException As SqlException
-                        ErrorMessage.Text = objException.Message.ToString
+                        ErrorMessage.Text = objException.Message
                     Finally
                         ' always close database
                         DBconnection.Close()

@@ -11,7 +11,7 @@ Public Class RegisterProduct
     ''' <summary>
     ''' The user name is read when the page instance is created, before Page_Load runs.
     ''' </summary>
-    Dim userName As String = User.Identity.Name.ToString()
+    Dim userName As String = User.Identity.Name
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         DBconnection.Open()
@@ -54,9 +54,9 @@ Public Class RegisterProduct
             mySQL &= "INSERT INTO Product (Id, SerialNumber, Model,Date,CustomerID) "
             mySQL &= "SELECT COALESCE(MAX(Id) + 1, @Id),@SerialNumber, @Model,@Date,@CustomerID FROM Product"
             ' Disposing this Using block also disposes the page-level connection, reopened below.
-            Using con As SqlConnection = DBconnection
-                Using cmd As New SqlCommand
-                    With cmd
+            Using DBconnection
+                Using command As New SqlCommand
+                    With command
                         .Connection = DBconnection
                         .CommandType = CommandType.Text
                         .CommandText = mySQL
@@ -68,12 +68,12 @@ Public Class RegisterProduct
                     End With
                     Try
                         DBconnection.Open()
-                        cmd.ExecuteNonQuery()
+                        command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('register product success!');</script>")
                         txtSNumber.Text = ""
                         Model.Text = ""
                     Catch ex As SqlException
-                        ErrorMessage.Text = ex.Message.ToString()
+                        ErrorMessage.Text = ex.Message
                     Finally
                         DBconnection.Close()
                     End Try

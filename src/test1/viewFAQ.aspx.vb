@@ -7,7 +7,6 @@ Public Class viewFAQ
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim Question As String = Request.QueryString("question")
-        Dim Sdr As SqlDataReader
         Dim DBconnection As New SqlConnection(ConfigurationManager.ConnectionStrings("DefaultConnection").ConnectionString)
         Dim cmd As New SqlCommand
         DBconnection.Open()
@@ -17,9 +16,8 @@ Public Class viewFAQ
             ' A missing question parameter becomes an empty string, so only rows with an empty
             ' question can match.
             cmd.Parameters.AddWithValue("@question", If(Question, String.Empty))
-            Sdr = cmd.ExecuteReader
             ' The open reader is bound directly, so rows are read during DataBind.
-            Repeater1.DataSource = Sdr
+            Repeater1.DataSource = cmd.ExecuteReader
             Repeater1.DataBind()
         Finally
             DBconnection.Close()

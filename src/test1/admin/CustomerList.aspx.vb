@@ -1,7 +1,6 @@
 Namespace test1
 Public Class CustomerList
     Inherits System.Web.UI.Page
-    Dim users() As String
 
     ''' <summary>
     ''' Nothing is loaded here, and this code never fills GridView1.

@@ -38,9 +38,9 @@ Public Class addFAQ
             mySQL &= "INSERT INTO FAQ (Id,Question, Solution, DateUpdate) "
             mySQL &= "SELECT COALESCE(MAX(Id) + 1, @Id),@Question,@Solution, @DateUpdate FROM FAQ"
             ' Disposing this Using block also disposes the page-level connection, reopened below.
-            Using con As SqlConnection = DBconnection
-                Using cmd As New SqlCommand
-                    With cmd
+            Using DBconnection
+                Using command As New SqlCommand
+                    With command
                         .Connection = DBconnection
                         .CommandType = CommandType.Text
                         .CommandText = mySQL
@@ -51,14 +51,14 @@ Public Class addFAQ
                     End With
                     Try
                         DBconnection.Open()
-                        cmd.ExecuteNonQuery()
+                        command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('FAQ add success!');</script>")
                         txtQuestion.Text = ""
                         txtSolution.Text = ""
                     Catch ex As SqlException
                         ' SQL errors are shown in ErrorMessage and not rethrown, so the text boxes
                         ' keep what was typed.
-                        ErrorMessage.Text = ex.Message.ToString()
+                        ErrorMessage.Text = ex.Message
                     Finally
                         DBconnection.Close()
                     End Try

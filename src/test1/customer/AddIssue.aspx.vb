@@ -62,7 +62,7 @@ Public Class AddIssue
                         txtDesc.Text = ""
                     Catch ex As SqlException
                         ' On a database error the message is shown and the typed text is kept.
-                        ErrorMessage.Text = ex.Message.ToString
+                        ErrorMessage.Text = ex.Message
                     Finally
                         DBconnection.Close()
                     End Try

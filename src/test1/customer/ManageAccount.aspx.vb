@@ -37,25 +37,25 @@ Public Class ManageAccount
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         If (Page.IsValid) Then
 
-            Dim CommandText As [String] = [String].Empty
+            Dim sql As String = String.Empty
 
             ' A user who already has a Customer row gets it updated; otherwise a row is inserted,
             ' its Id taken in the insert itself (number only for an empty table).
-            CommandText += "UPDATE Customer SET FirstName=@FirstName, LastName=@LastName, Address=@Address, Phone=@Phone WHERE UserName=@UserName; "
+            sql += "UPDATE Customer SET FirstName=@FirstName, LastName=@LastName, Address=@Address, Phone=@Phone WHERE UserName=@UserName; "
 
-            CommandText += "INSERT INTO Customer (Id,FirstName, LastName, Address,Phone,Email,UserName) "
+            sql += "INSERT INTO Customer (Id,FirstName, LastName, Address,Phone,Email,UserName) "
 
-            CommandText += "SELECT (SELECT COALESCE(MAX(Id) + 1, @Id) FROM Customer),@FirstName, @LastName,@Address,@Phone,@Email,@UserName "
+            sql += "SELECT (SELECT COALESCE(MAX(Id) + 1, @Id) FROM Customer),@FirstName, @LastName,@Address,@Phone,@Email,@UserName "
 
-            CommandText += "WHERE NOT EXISTS (SELECT * FROM Customer WHERE UserName=@UserName)"
+            sql += "WHERE NOT EXISTS (SELECT * FROM Customer WHERE UserName=@UserName)"
 
             ' Opens the connection again and disposes it afterwards.
             Using DBconnection
-                Using cmd As New SqlCommand()
-                    With cmd
+                Using command As New SqlCommand()
+                    With command
                         .Connection = DBconnection
                         .CommandType = CommandType.Text
-                        .CommandText = CommandText
+                        .CommandText = sql
                         .Parameters.AddWithValue("@Id", number)
                         .Parameters.AddWithValue("@FirstName", txtFname.Text)
                         .Parameters.AddWithValue("@LastName", txtLname.Text)
@@ -63,19 +63,19 @@ Public Class ManageAccount
                         .Parameters.AddWithValue("@Phone", txtPhone.Text)
                         ' The email comes from the Membership record for the signed-in name, not
                         ' from the form.
-                        .Parameters.AddWithValue("@Email", userEmail(User.Identity.Name.ToString()))
+                        .Parameters.AddWithValue("@Email", userEmail(User.Identity.Name))
                         .Parameters.AddWithValue("@UserName", User.Identity.Name)
 
                     End With
 
                     Try
                         DBconnection.Open()
-                        cmd.ExecuteNonQuery()
+                        command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('Update Profile success!');</script>")
 
                     Catch ex As SqlException
 
-                        ErrorMessage.Text = ex.Message.ToString()
+                        ErrorMessage.Text = ex.Message
 
                     Finally
                         DBconnection.Close()
@@ -89,9 +89,8 @@ Public Class ManageAccount
     ''' <summary>
     ''' Looks up the Membership user by name and returns that user's stored email.
     ''' </summary>
-    Public Shared Function userEmail(ByVal sUt As String) As [String]
-        Dim usercurrent As MembershipUser = System.Web.Security.Membership.GetUser(sUt)
-        Return usercurrent.Email.ToString()
+    Public Shared Function userEmail(ByVal userName As String) As String
+        Return Membership.GetUser(userName).Email
     End Function
 
 

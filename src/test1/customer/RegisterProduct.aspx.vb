@@ -13,7 +13,7 @@ Public Class RegisterProduct1
     ''' <summary>
     ''' Set once per page instance. GetCustomerID uses it to find the Customer row.
     ''' </summary>
-    Dim userName As String = User.Identity.Name.ToString
+    Dim userName As String = User.Identity.Name
 
     ''' <summary>
     ''' Both the next Product Id and the customer's Id are loaded here. Load precedes
@@ -60,20 +60,20 @@ Public Class RegisterProduct1
     Private Sub btnRegister_Click(sender As Object, e As EventArgs) Handles btnRegister.Click
         If (Page.IsValid) Then
 
-            Dim CommandText As [String] = [String].Empty
+            Dim sql As String = String.Empty
 
-            CommandText += "INSERT INTO Product (Id, SerialNumber, Model,Date,CustomerID) "
+            sql += "INSERT INTO Product (Id, SerialNumber, Model,Date,CustomerID) "
 
             ' The Id is taken in the insert itself (number only for an empty table), so two
             ' registrations at once do not get the same Id.
-            CommandText += "SELECT COALESCE(MAX(Id) + 1, @Id),@SerialNumber, @Model,@Date,@CustomerID FROM Product"
+            sql += "SELECT COALESCE(MAX(Id) + 1, @Id),@SerialNumber, @Model,@Date,@CustomerID FROM Product"
 
             Using DBconnection
-                Using cmd As New SqlCommand()
-                    With cmd
+                Using command As New SqlCommand()
+                    With command
                         .Connection = DBconnection
                         .CommandType = CommandType.Text
-                        .CommandText = CommandText
+                        .CommandText = sql
                         .Parameters.AddWithValue("@id", number)
                         .Parameters.AddWithValue("@SerialNumber", txtSNumber.Text)
                         .Parameters.AddWithValue("@Model", Model.Text)
@@ -85,7 +85,7 @@ Public Class RegisterProduct1
 
                     Try
                         DBconnection.Open()
-                        cmd.ExecuteNonQuery()
+                        command.ExecuteNonQuery()
                         Response.Write("<script language=""javascript"">alert('register product success!');</script>")
                         ' The inputs are cleared only after a successful insert, so on an error
                         ' they stay for correction.
@@ -93,7 +93,7 @@ Public Class RegisterProduct1
                         Model.Text = ""
                     Catch ex As SqlException
 
-                        ErrorMessage.Text = ex.Message.ToString()
+                        ErrorMessage.Text = ex.Message
 
                     Finally
                         DBconnection.Close()

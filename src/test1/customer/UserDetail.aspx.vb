@@ -83,35 +83,34 @@ Public Class UserDetail
             Dim Lname As String = CType(e.Item.FindControl("txtLname"), TextBox).Text
             Dim Address As String = CType(e.Item.FindControl("txtAddress"), TextBox).Text
             Dim Phone As String = CType(e.Item.FindControl("txtPhone"), TextBox).Text
-            Dim CommandText As [String] = [String].Empty
             ' A row changes only when the Id and the signed-in username match the same record.
             ' Otherwise zero rows are updated.
-            CommandText = "Update customer set FirstName= @Fname, LastName=@Lname,Address=@Address,Phone=@Phone where Id=@id and username=@username"
+            Dim sql As String = "Update customer set FirstName= @Fname, LastName=@Lname,Address=@Address,Phone=@Phone where Id=@id and username=@username"
             DBconnection.Open()
 
             Using DBconnection
 
-                Dim cmd = New SqlCommand(CommandText, DBconnection)
-                cmd.Parameters.AddWithValue("@Fname", Fname)
-                cmd.Parameters.AddWithValue("@Lname", Lname)
-                cmd.Parameters.AddWithValue("@Address", Address)
-                cmd.Parameters.AddWithValue("@Phone", Phone)
+                Dim update As New SqlCommand(sql, DBconnection)
+                update.Parameters.AddWithValue("@Fname", Fname)
+                update.Parameters.AddWithValue("@Lname", Lname)
+                update.Parameters.AddWithValue("@Address", Address)
+                update.Parameters.AddWithValue("@Phone", Phone)
 
                 ' Takes the Id from the CommandArgument set on the item's update link.
-                cmd.Parameters.AddWithValue("@Id", e.CommandArgument)
-                cmd.Parameters.AddWithValue("@username", User.Identity.Name)
+                update.Parameters.AddWithValue("@Id", e.CommandArgument)
+                update.Parameters.AddWithValue("@username", User.Identity.Name)
 
 
 
                 Try
-                    cmd.ExecuteNonQuery()
+                    update.ExecuteNonQuery()
                     Response.Write("<script language=""javascript"">alert('User Information update success!');</script>")
                     ' Rebinding recreates the items in label mode with the saved values.
                     BindRepeater()
 
                 Catch Ex As SqlException
 
-                    Response.Write("<script language=""javascript"">alert('" & HttpUtility.JavaScriptStringEncode(Ex.Message.ToString()) & "');</script>")
+                    Response.Write("<script language=""javascript"">alert('" & HttpUtility.JavaScriptStringEncode(Ex.Message) & "');</script>")
 
                 Finally
 

@@ -80,7 +80,7 @@ Public Class IssueDetail
                         Response.Redirect(Request.RawUrl)
 
                     Catch ex As SqlException
-                        ErrorMessage.Text = ex.Message.ToString
+                        ErrorMessage.Text = ex.Message
                     Finally
                         DBconnection.Close()
                     End Try
