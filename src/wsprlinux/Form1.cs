@@ -253,7 +253,7 @@ namespace wsprlinux
 
 	   #endregion
 
-		#region Constructur
+		#region Constructor
 		/// <summary>
 		/// The order of steps matters. cwd must be set before any path is built, the config must be
 		/// read before the bitmap uses gphsize, and the lists must be bound before spots load.
@@ -393,8 +393,7 @@ namespace wsprlinux
 		/// </summary>
 		private static string myFilePath (string file)
 		{
-			string pathplusfile = info.cwd + "/" + file; 
-			return pathplusfile;
+			return info.cwd + "/" + file;
 		}
 		#endregion FilePath
 
@@ -405,7 +404,6 @@ namespace wsprlinux
 		}
 
 		#endregion FormClosing
-
 		#region initSystem
 
 
@@ -624,25 +622,25 @@ namespace wsprlinux
 			try 
 			{
 				Bitmap neubm = new Bitmap(xsize,ysize);
-				Graphics g1   = Graphics.FromImage(neubm);
+				Graphics gneu = Graphics.FromImage(neubm);
 				
 				//mb um 1 Pixel nach unten kopieren abzgl. Titelbreite
 				Rectangle srcrect = new Rectangle(0,ygph,xsize,ysize-ygph-1);
 
 				// Copies rows ygph..ysize-2 one pixel lower into the empty temporary bitmap.
-				g1.DrawImage(mb, 0 , ygph+1 , srcrect,GraphicsUnit.Pixel);
-				g1.Dispose();
+				gneu.DrawImage(mb, 0 , ygph+1 , srcrect,GraphicsUnit.Pixel);
+				gneu.Dispose();
 
-				Graphics g2   = Graphics.FromImage(mb);
+				Graphics gmb = Graphics.FromImage(mb);
 				Rectangle destrect = new Rectangle(0,0,xsize,ysize); 
 				// The temporary bitmap's untouched top rows are transparent, so drawing it all
 				// back over mb leaves mb's title strip intact.
-				g2.DrawImage(neubm,0, 0, destrect,GraphicsUnit.Pixel);
+				gmb.DrawImage(neubm,0, 0, destrect,GraphicsUnit.Pixel);
 
 				// neue Zeile einfügen
-				insertPixelLine (g2);
+				insertPixelLine (gmb);
 
-				g2.Dispose();
+				gmb.Dispose();
 				neubm.Dispose();
 
 			}
@@ -651,7 +649,7 @@ namespace wsprlinux
 
 		#endregion copyBm
 
-        #region insertPixellLine
+        #region insertPixelLine
 
 		/// <summary>
 		/// Filters one spectrum row in fixed stages: Y average over recent rows, X moving average,
@@ -659,7 +657,7 @@ namespace wsprlinux
 		/// saveya is copied back into arr, so each stage reads the previous stage's result and arr
 		/// ends up holding the filtered row.
 		/// </summary>
-		private void insertPixelLine(Graphics g1 )
+		private void insertPixelLine(Graphics g)
 		{
 			int hp = 0;
 			int[] saveya = new int[sizeHz * this.pixelPerHz];	
@@ -756,10 +754,10 @@ namespace wsprlinux
                     i == (1500 - this.minHz) * this.pixelPerHz || 
                    ((i == (1450 - this.minHz) * this.pixelPerHz || 
                      i == (1550 - this.minHz) * this.pixelPerHz) && (this.toggle % 3) == 0))
-					 g1.DrawLine(this.penyellow,hp,ygph,hp+1,ygph);
+					 g.DrawLine(this.penyellow,hp,ygph,hp+1,ygph);
 
 				 else		 
-					 g1.DrawLine(pen,hp,ygph,hp+1,ygph);
+					 g.DrawLine(pen,hp,ygph,hp+1,ygph);
                 
 				 pen.Dispose();
 				 hp++;
@@ -771,7 +769,7 @@ namespace wsprlinux
 			// history is zeroed so that no averages span two periods.
 			if (separatorline == 1)
 			{
-				g1.DrawLine(new Pen(Color.DarkGray), (1400 - this.minHz) * this.pixelPerHz, ygph+1, (1600 - this.minHz) * this.pixelPerHz,ygph+1);
+				g.DrawLine(new Pen(Color.DarkGray), (1400 - this.minHz) * this.pixelPerHz, ygph+1, (1600 - this.minHz) * this.pixelPerHz,ygph+1);
                 separatorline = 0;
 
 				for (int i = 0; i < (sizeHz * this.pixelPerHz);i++)
@@ -797,14 +795,13 @@ namespace wsprlinux
 						TimeSpan tim = new TimeSpan(0,1,0);
 						t = t - tim; // eine Minute zurück
 					}
-					string timestring;
-					timestring = t.Hour.ToString().PadLeft(2,'0') + ":" + t.Minute.ToString().PadLeft(2,'0');
-					g1.DrawString(timestring,font,Brushes.White,(1400 - this.minHz) * this.pixelPerHz - 29,ygph + 3);
+					string timestring = t.Hour.ToString().PadLeft(2,'0') + ":" + t.Minute.ToString().PadLeft(2,'0');
+					g.DrawString(timestring,font,Brushes.White,(1400 - this.minHz) * this.pixelPerHz - 29,ygph + 3);
 				}
 			}
 		}
 
-		#endregion insertPixellLine
+		#endregion insertPixelLine
 
         #region panel2_Paint
 
@@ -883,10 +880,9 @@ namespace wsprlinux
 		/// </summary>
 		private Color make_Colors(int v)
 		{
-			int str = maxcolval;
 			int sh  = -zerocolval;
 
-			int d  = (str - sh)/10;
+			int d  = (maxcolval - sh)/10;
 
 			int light   = 255;
 			int middle  = 192;
@@ -987,8 +983,7 @@ namespace wsprlinux
 					DateTime pctimeNow = DateTime.UtcNow;
 					// The time sent is one second ahead of the PC clock. The frame is 'R', hour,
 					// minute, second, and a fifth byte that stays 0.
-					TimeSpan d1 = new TimeSpan (0,0,1); //simulate GPS shift of one sec
-					pctimeNow += d1;
+					pctimeNow += new TimeSpan (0,0,1); //simulate GPS shift of one sec
 
 					rtctime [0] = (byte)'R';
 					rtctime [1] = (byte)pctimeNow.Hour;
@@ -1034,7 +1029,7 @@ namespace wsprlinux
 					h += this.lastvals[i];
 				h /= valanz;
 
-				ts_progbar_wsprtx.Value = h * 162 / 100;
+				ts_progbar_wsprtx.Value = h * ts_progbar_wsprtx.Maximum / 100;
 				if ((h < 10) || (h > 90))
 					ts_progbar_wsprtx.ForeColor = Color.Red;
 				else if ((h < 30) || (h > 70))
@@ -1176,16 +1171,15 @@ namespace wsprlinux
 				     try
 					 {
 						 this.callqrglist.Clear();
-						 string s = loadfile.ReadToEnd();
-						 string[] tmp1 = s.Split(new char[] {'\n'}, StringSplitOptions.RemoveEmptyEntries);
+						 string[] lines = loadfile.ReadToEnd().Split(new char[] {'\n'}, StringSplitOptions.RemoveEmptyEntries);
 						 int count = 400; // max anzahl spots zum lesen
 						 List<string> l = new List<string>();
 						 List<string> lcall = new List<string>(); 
-						 int num = tmp1.Length-1;
+						 int num = lines.Length-1;
 						 for (int j = 0;j < count;j++)
 						 {
 						    if (num < 0) break;
-							string[] tmp = tmp1[num].Split(new char[] {' '}, StringSplitOptions.RemoveEmptyEntries);
+							string[] tmp = lines[num].Split(new char[] {' '}, StringSplitOptions.RemoveEmptyEntries);
 						    string klist = "";
 
 							// The fields are arranged to match the mode 0 header from
@@ -1489,10 +1483,8 @@ namespace wsprlinux
 		{
 			try
 			{
-			string fn;
-			TimeSpan ts = new TimeSpan(0,0,1);
-			dt = dt.Add(ts);
-			fn = "wav/wspr_" + dt.Year.ToString().Substring(2) + dt.Month.ToString().PadLeft(2,'0') + dt.Day.ToString().PadLeft(2,'0') + "_"  
+			dt = dt.AddSeconds(1);
+			string fn = "wav/wspr_" + dt.Year.ToString().Substring(2) + dt.Month.ToString().PadLeft(2,'0') + dt.Day.ToString().PadLeft(2,'0') + "_"  
 				 + dt.Hour.ToString().PadLeft(2,'0') + dt.Minute.ToString().PadLeft(2,'0') + ".wav";	
 			fn = myFilePath (fn);
 				
@@ -1520,13 +1512,11 @@ namespace wsprlinux
 		private void uploadToWsprNet()
 		{
 
-			string wsprdout;
-			string wsprdsumout;
 			string wsprdsumfile = myFilePath ("wsprdsum.out");
 			string wsprdfile    = myFilePath ("wsprd.out");
 
-			wsprdout = "";
-			wsprdsumout = "";
+			string wsprdout = "";
+			string wsprdsumout = "";
 			if (File.Exists(wsprdfile)) wsprdout = File.ReadAllText (wsprdfile);
 			if (File.Exists(wsprdsumfile)) wsprdsumout = File.ReadAllText(wsprdsumfile);
 			if ((!cb_upload.Checked) || ((wsprdsumout + wsprdout).Length <= 5)) 
@@ -1540,7 +1530,7 @@ namespace wsprlinux
 			// --form-string sends call and grid literally, so a leading '@' or '<' in them is not
 			// treated as a file reference. Only the allmept field attaches the file.
 			proc_curl.StartInfo.Arguments = "-m 8" + " -F " + quoteArgument("allmept=@" + wsprdsumfile) + " --form-string " + quoteArgument("call=" + info.callsign) + " --form-string " + quoteArgument("grid=" + info.qthloc) + " " + Properties.Settings.Default.SpotSite + "/meptspots.php";
-			bool curlRunning = proc_curl.Start();
+			proc_curl.Start();
 			Console.WriteLine ("hochladen gestartet");
 		
 		}
@@ -1557,8 +1547,7 @@ namespace wsprlinux
 		{
 				Process uproc = (Process) sender;
 
-				int code = uproc.ExitCode;
-				if (code == 0) 
+				if (uproc.ExitCode == 0) 
 				{
 					Console.WriteLine ("hochladen fertig");
 					File.Delete(myFilePath ("wsprdsum.out"));
@@ -1580,10 +1569,9 @@ namespace wsprlinux
 		/// </summary>
 		private void comboBox1_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
-			string s = comboBox1.Text;
-         string[] tmp = s.Split(new char[] {' '}, StringSplitOptions.RemoveEmptyEntries);
-			info.band = tmp[0].TrimEnd('m').Trim();
-			info.qrg  = tmp[1];
+			string[] parts = comboBox1.Text.Split(new char[] {' '}, StringSplitOptions.RemoveEmptyEntries);
+			info.band = parts[0].TrimEnd('m').Trim();
+			info.qrg  = parts[1];
 			cb_upload.Checked = false;
 			saveConfig();
 			bitmapTitle();
@@ -1692,9 +1680,9 @@ namespace wsprlinux
 					if (cb_average.Text == " " || cb_average.Text == "")
 						cb_average.Text = "1";
 					string bu = this.ReadString(sr);
-					cb_1px.Checked = ((bu == "1") ? true:false);
+					cb_1px.Checked = (bu == "1");
 					bu = this.ReadString(sr);
-					cb_equal.Checked = ((bu == "1") ? true:false);
+					cb_equal.Checked = (bu == "1");
 					getweb.maxtime = Convert.ToInt32(this.ReadString(sr));
 					cb_maxtime.Text = cb_maxtime1.Text = cb_maxtime2.Text = getweb.maxtime.ToString();
 					int cr = Convert.ToInt32(this.ReadString(sr));
@@ -1708,9 +1696,9 @@ namespace wsprlinux
 					if ((cb_yaverage.Text == " ") || (cb_yaverage.Text == ""))
 						cb_yaverage.Text = "1";
 					bu = this.ReadString(sr);
-					cb_autozero.Checked = ((bu == "1") ? true:false);
+					cb_autozero.Checked = (bu == "1");
 					bu = this.ReadString(sr);
-					cb_showcall.Checked = ((bu == "1") ? true:false);
+					cb_showcall.Checked = (bu == "1");
 				}
 				catch (Exception) {}
 
@@ -1849,14 +1837,14 @@ namespace wsprlinux
 		/// </summary>
 		private void listBox1_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
-			ListBox l1 = (ListBox)sender;
-			if (l1.SelectedItem == null)
+			ListBox lb = (ListBox)sender;
+			if (lb.SelectedItem == null)
 			{ 
 				this.selfrq = "";
 				return;
 			}
 
-			string s = l1.SelectedItem.ToString();
+			string s = lb.SelectedItem.ToString();
 			if ((this.selfrq != null) && (s == this.lastSelected))
 			{
 				this.selfrq = null;
@@ -1874,7 +1862,7 @@ namespace wsprlinux
 		}
 		#endregion listBox1_SelectedIndexChanged
 
-        #region panel1_Click
+        #region panel2_Click
 
 		/// <summary>
 		/// Converts the click x to Hz with integer division: x = 301 in large mode gives 150 + 1350
@@ -1888,10 +1876,10 @@ namespace wsprlinux
 			 //Transform coordinates
 			 Point mousePos = myp.PointToClient(Cursor.Position);
 			
-             double x1 = (mousePos.X / this.pixelPerHz + this.minHz);
-			 double qrg = x1 / 1000000;
+             double hz = (mousePos.X / this.pixelPerHz + this.minHz);
+			 double qrg = hz / 1000000;
 			 qrg += this.dfreq;
-			 lb_info.Text = qrg.ToString("0.000000") + " MHz ... " + x1.ToString() + " Hz";
+			 lb_info.Text = qrg.ToString("0.000000") + " MHz ... " + hz.ToString() + " Hz";
 			 //show spots
 
 			string text;
@@ -1899,13 +1887,13 @@ namespace wsprlinux
 			{
 				text = o.ToString();
 				string[] tmp = text.Split(new char[] {' '}, StringSplitOptions.RemoveEmptyEntries);
-				double x2 = 0;
+				double spotqrg = 0;
 				if (!cb_sort.Checked)
-				   x2 = info.MyToDouble(tmp[3]);
+				   spotqrg = info.MyToDouble(tmp[3]);
 				else
-				   x2 = info.MyToDouble(tmp[1]);
+				   spotqrg = info.MyToDouble(tmp[1]);
 
-				if (Math.Abs(x2 - qrg) < 0.000005)
+				if (Math.Abs(spotqrg - qrg) < 0.000005)
 				{
 					//Spot selected
 					int ind = listBox1.FindString (text);
@@ -1915,7 +1903,7 @@ namespace wsprlinux
 			}
 		}
 
-        #endregion panel1_Click
+        #endregion panel2_Click
 
 		private void cb_qrgmarker_CheckedChanged(object sender, System.EventArgs e)
 		{
@@ -2198,16 +2186,16 @@ namespace wsprlinux
 			string helpmsg = this.msg.Substring(x);
 			if (helpmsg.Length < 2) return null;
 
-			int x1 = helpmsg.Substring(1).IndexOf('#');
-         if (x1 == -1)
+			int len = helpmsg.Substring(1).IndexOf('#');
+         if (len == -1)
 			{
-				x1 = helpmsg.IndexOf('\r');
-				if (x1 == -1) return null;
+				len = helpmsg.IndexOf('\r');
+				if (len == -1) return null;
 			}
-			x1++;
+			len++;
 
-			helpmsg = helpmsg.Substring(0,x1); //msg sauber abschneiden falls zweites # gefunden wird !
-			this.msg = this.msg.Substring (x + x1);
+			helpmsg = helpmsg.Substring(0,len); //msg sauber abschneiden falls zweites # gefunden wird !
+			this.msg = this.msg.Substring (x + len);
 			helpmsg = helpmsg.Trim ('\r');
 			return helpmsg;
 		}
@@ -2353,9 +2341,7 @@ namespace wsprlinux
 				  // The value is in tenths of a dBm: 370 shows "37 dBm". Integer division
 				  // truncates toward zero, so -105 still shows "-10 dBm", while -115 clears the
 				  // text.
-				  int di = Convert.ToInt32 (msgs.Substring (2));
-					int did = di;
-					did /= 10; 
+				  int did = Convert.ToInt32 (msgs.Substring (2)) / 10;
 					if (did < -10) 
 						this.spower = "";
 					else
@@ -2507,17 +2493,15 @@ namespace wsprlinux
 		private void SetBandlist()
 		{
          //WSPR and Tuning at actual Band
-			string wsprq = info.band;
 			// '4' plus the band text selects the band for WSPR and tuning. Then "I1" plus the band
 			// selects a single band, or "I0" is sent when the band text is empty.
-			ser.WriteSerialFrame ("4" + wsprq + "\n");
+			ser.WriteSerialFrame ("4" + info.band + "\n");
 			
            //Bandlist ALL or single Band for DDS
-			string bal = info.band;
-			if (bal.Length > 0)
-			   ser.WriteSerialFrame ("I1" + bal + "\n");
+			if (info.band.Length > 0)
+			   ser.WriteSerialFrame ("I1" + info.band + "\n");
 			else
-			   ser.WriteSerialFrame ("I0" + bal + "\n");
+			   ser.WriteSerialFrame ("I0\n");
 		}
 		#endregion SetBandlist
 
@@ -2728,8 +2712,7 @@ namespace wsprlinux
 				s = s.Replace(',','.');
 				double df = Convert.ToDouble (s,CultureInfo.InvariantCulture);
 				df *= 1000000;
-				uint ii = (uint)df;
-				return ii;
+				return (uint)df;
 			}
 			catch {}
 			return 0;
@@ -2945,10 +2928,7 @@ namespace wsprlinux
 	  /// </summary>
 	  private void tolb (ListBox lb,string s1,string s2)
 	  {
-			int one = 20;
-			int two = 30;
-			var ress = s1.PadRight(one) + s2.PadRight(two);
-			lb.Items.Add(ress);
+			lb.Items.Add(s1.PadRight(20) + s2.PadRight(30));
 	  }
 
 	  /// <summary>
