@@ -236,9 +236,6 @@ namespace wsprlinux{
             {
                 return;
             }
-            string spotband = info.band;
-            if ((spotband == "630") || (spotband == "2200")) spotband = "2190";
-
             // Two requests per callsign, one by transmitting call and one by reporter, both for
             // all bands; the band filter is applied later in the queries.
             pollWspr(call, spotnumber,Properties.Settings.Default.SpotSite + "/olddb?mode=html&band=all&limit="+ spotnumber + "&findcall=" + call + "&sort=date");
@@ -383,13 +380,13 @@ namespace wsprlinux{
 
                 // Receive side: rows reported by the user, newest first, newer than the cutoff and
                 // inside the band limits from makeSpotFreq.
-                string q1 = "select * from spots where reporter=\"" + escapeSql(info.mycall) + "\" AND datetime > \"" + maxtime + "\" " + freq + " ORDER BY datetime DESC";
+                string myQuery = "select * from spots where reporter=\"" + escapeSql(info.mycall) + "\" AND datetime > \"" + maxtime + "\" " + freq + " ORDER BY datetime DESC";
 
 
-                myReports = sql.read(q1);
+                myReports = sql.read(myQuery);
 
-                string q2 = "select * from spots where reporter=\"" + escapeSql(info.friendcallsign) + "\" AND datetime > \"" + maxtime + "\" " + freq + " ORDER BY datetime DESC";
-                urReports = sql.read(q2);
+                string urQuery = "select * from spots where reporter=\"" + escapeSql(info.friendcallsign) + "\" AND datetime > \"" + maxtime + "\" " + freq + " ORDER BY datetime DESC";
+                urReports = sql.read(urQuery);
 
 
                 sql.close();
@@ -618,12 +615,12 @@ namespace wsprlinux{
                 string freq = makeSpotFreq();
                 // Transmit side: rows whose call column is the user's callsign, newest first,
                 // within the cutoff and band.
-                string q1 ="select * from spots where call=\"" + escapeSql(info.mycall) + "\" AND datetime > \"" + maxtime + "\" " + freq + " ORDER BY datetime DESC";
+                string myQuery = "select * from spots where call=\"" + escapeSql(info.mycall) + "\" AND datetime > \"" + maxtime + "\" " + freq + " ORDER BY datetime DESC";
 
-                myReports = sql.read(q1);
+                myReports = sql.read(myQuery);
 
-                string q2 = "select * from spots where call=\"" + escapeSql(info.friendcallsign) + "\" AND datetime > \"" + maxtime + "\" " + freq + " ORDER BY datetime DESC";
-                urReports = sql.read(q2);
+                string urQuery = "select * from spots where call=\"" + escapeSql(info.friendcallsign) + "\" AND datetime > \"" + maxtime + "\" " + freq + " ORDER BY datetime DESC";
+                urReports = sql.read(urQuery);
 
 
                 sql.close();
@@ -755,7 +752,7 @@ namespace wsprlinux{
 
             dt -= ts;
             long t = dt.Ticks;
-            t /= (long)100000000;
+            t /= 100000000;
             return (t.ToString());
         }
 
@@ -776,9 +773,6 @@ namespace wsprlinux{
 
         public int Compare(string x, string y)
         {
-            if (_baseComparer.Compare(x.Substring(1), y.Substring(1)) == 0)
-                return 0;
-
             return _baseComparer.Compare(x.Substring(1), y.Substring(1));
         }
     }
@@ -900,14 +894,13 @@ namespace wsprlinux{
 
             s = dr[3].ToString();
             qthloc = dr[4].ToString();
-            string pwr = dr[5].ToString();
-            string tqrg = dr[8].ToString();
+            string distance = dr[8].ToString();
 
             mysnr = Convert.ToInt32(s);
             // Text is othercall padded to 10, SNR to 5, frequency in MHz with six decimals to 12,
-            // and column 8 to 9; for example, frequency 14097050 shows as 14.097050, with the
+            // and the distance (column 8) to 9; for example, frequency 14097050 shows as 14.097050, with the
             // decimal separator of the current culture.
-            mytext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (tqrg.PadLeft(9)));
+            mytext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (distance.PadLeft(9)));
 
 
         }
@@ -928,11 +921,10 @@ namespace wsprlinux{
 
             s = dr[3].ToString();
             qthloc = dr[4].ToString();
-            string pwr = dr[5].ToString();
-            string tqrg = dr[8].ToString();
+            string distance = dr[8].ToString();
 
             ursnr = Convert.ToInt32(s);
-            urtext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (tqrg.PadLeft(9)));
+            urtext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (distance.PadLeft(9)));
 
 
         }
@@ -949,11 +941,10 @@ namespace wsprlinux{
 
             string s = dr[3].ToString();
             qthloc = dr[4].ToString();
-            string pwr = dr[5].ToString();
-            string tqrg = dr[8].ToString();
+            string distance = dr[8].ToString();
 
             ursnr = Convert.ToInt32(s);
-            urtext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (tqrg.PadLeft(9)));
+            urtext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (distance.PadLeft(9)));
         }
 
         //-------------------------------------------------
@@ -965,7 +956,7 @@ namespace wsprlinux{
             dt = Convert.ToInt64(s);
 
             // In transmit rows the other station and its locator sit in columns 6 and 7, while
-            // frequency, SNR and column 8 are where they are in receive rows.
+            // frequency, SNR and distance are where they are in receive rows.
             othercall = dr[6].ToString();
 
             string freq = dr[2].ToString();
@@ -974,11 +965,10 @@ namespace wsprlinux{
 
             s = dr[3].ToString();
             qthloc = dr[7].ToString();
-            string pwr = dr[5].ToString();
-            string tqrg = dr[8].ToString();
+            string distance = dr[8].ToString();
 
             mysnr = Convert.ToInt32(s);
-            mytext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (tqrg.PadLeft(9)));
+            mytext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (distance.PadLeft(9)));
         }
 
         //----------------------------------------------------------
@@ -996,11 +986,10 @@ namespace wsprlinux{
 
             s = dr[3].ToString();
             qthloc = dr[7].ToString();
-            string pwr = dr[5].ToString();
-            string tqrg = dr[8].ToString();
+            string distance = dr[8].ToString();
 
             ursnr = Convert.ToInt32(s);
-            urtext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (tqrg.PadLeft(9)));
+            urtext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (distance.PadLeft(9)));
 
 
         }
@@ -1018,11 +1007,10 @@ namespace wsprlinux{
 
             string s = dr[3].ToString();
             qthloc = dr[7].ToString();
-            string pwr = dr[5].ToString();
-            string tqrg = dr[8].ToString();
+            string distance = dr[8].ToString();
 
             ursnr = Convert.ToInt32(s);
-            urtext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (tqrg.PadLeft(9)));
+            urtext = othercall.PadRight(10) + (s.PadLeft(5)) + ((f / 1000000.0).ToString("0.000000").PadLeft(12) + (distance.PadLeft(9)));
         }
 
     }
