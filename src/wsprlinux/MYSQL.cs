@@ -25,8 +25,6 @@ namespace wsprlinux
         public MYSQL()
         {
             OperatingSystem os = Environment.OSVersion;
-            string pid = os.Platform.ToString();
-
             // Any OS version string containing "indow" picks the System.Data.SQLite branch; every
             // other platform takes the Mono.Data.Sqlite branch.
             if (os.VersionString.Contains("indow"))

@@ -12,9 +12,7 @@ namespace wsprlinux
         public callqrg(string c, string q)
         {
             call = c;
-            double d = info.MyToDouble(q);
-            d = d * 1.0E6;
-            qrgHz = (int)System.Math.Round(d);
+            qrgHz = (int)System.Math.Round(info.MyToDouble(q) * 1.0E6);
         }
     }
 }

@@ -94,8 +94,7 @@ namespace wsprlinux
         {
             try
             {
-                LatLong latlon = new LatLong();
-                latlon = LocatorToLatLong(locator);
+                LatLong latlon = LocatorToLatLong(locator);
                 slat = latlon.Lat.ToString("0.00");
                 slong = latlon.Long.ToString("0.00");
                 // Replacing commas gives dot-decimal text even where the culture writes 51.02 as
@@ -214,10 +213,10 @@ namespace wsprlinux
             return loc;
         }
 
-        // (3) Convert radians to degrees
+        // Convert radians to degrees
         public double RadToDeg(double rad) { return (rad / System.Math.PI) * 180.0; }
 
-        // (2) Convert degrees to radians
+        // Convert degrees to radians
         public double DegToRad(double deg) { return (deg / 180.0) * System.Math.PI; }
         /// <summary>
         /// Returns 0 when either locator fails to parse, because LocatorToLatLong reports that as
@@ -225,18 +224,18 @@ namespace wsprlinux
         /// </summary>
         public double Distance(string A, string B)
         {
-            LatLong A1 = LocatorToLatLong(A);
-            LatLong B1 = LocatorToLatLong(B);
+            LatLong posA = LocatorToLatLong(A);
+            LatLong posB = LocatorToLatLong(B);
 
-            if (A1.Lat == 0.0 && A1.Long == 0.0)
+            if (posA.Lat == 0.0 && posA.Long == 0.0)
                 return 0.0;
-            if (B1.Lat == 0.0 && B1.Long == 0.0)
+            if (posB.Lat == 0.0 && posB.Long == 0.0)
                 return 0.0;
 
-            return Distance(A1, B1);
+            return Distance(posA, posB);
         }
 
-        // (4) Calculate distance between A and B in km
+        // Calculate distance between A and B in km
         public double Distance(double lat1, double long1, double lat2, double long2)
         {
             LatLong A;
@@ -266,8 +265,7 @@ namespace wsprlinux
             if (sinx < 0)
                 psi = System.Math.PI - psi;
             // With this radius a quarter circle comes to about 10001 km.
-            double d = 6367 * psi;
-            return d;
+            return 6367 * psi;
         }
 
         public double Azimuth(string A, string B)
@@ -275,7 +273,7 @@ namespace wsprlinux
             return Azimuth(LocatorToLatLong(A), LocatorToLatLong(B));
         }
 
-        // (5) Calculate azimuth of A to B (in degrees)
+        // Calculate azimuth of A to B (in degrees)
         public double Azimuth(LatLong A, LatLong B)
         {
             if (A.CompareTo(B) == 0)

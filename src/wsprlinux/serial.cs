@@ -32,7 +32,7 @@ namespace wsprlinux
 		/// </summary>
 		uint reg32 = 0xFFFFFFFF;
 		long oldtick = 0;
-		byte lastcmd = (byte)0;
+		byte lastcmd = 0;
 		/// <summary>
 		/// Number of WriteSerial calls left before the head frame is written again; 0 means it is
 		/// written on the next call.
@@ -49,9 +49,7 @@ namespace wsprlinux
 			if (info.modemportopen)
 				return true;
 
-
-			bool ok = OpenSerial();
-			return ok;
+			return OpenSerial();
 		}
 
 		public bool OpenSerial()
@@ -90,8 +88,7 @@ namespace wsprlinux
 					try
 					{
 						sp.Open();
-						string outs = "C"; // give Idle command
-						WriteSerialFrameInit(outs);
+						WriteSerialFrameInit("C"); // give Idle command
 						System.Threading.Thread.Sleep(250);
 						openstatus = 1;
 						waittime = 0;
@@ -355,10 +352,7 @@ namespace wsprlinux
 
 		public bool IsReady()
 		{
-			if(txbuf.Count == 0)
-				return true;
-			else
-				return false;
+			return txbuf.Count == 0;
 		}
 
 		int portidx = 0;
