@@ -40,15 +40,15 @@ namespace personalplanner
 					// All three flags true means a day group. Month and Year true means a month
 					// group. Only Year true means a year group. Any other combination gets no
 					// heading.
-					if (isBetween && myObjectivesManagersCollection[i].Day.Equals(true) && myObjectivesManagersCollection[i].Month.Equals(true) && myObjectivesManagersCollection[i].Year.Equals(true) )
+					if (myObjectivesManagersCollection[i].Day.Equals(true) && myObjectivesManagersCollection[i].Month.Equals(true) && myObjectivesManagersCollection[i].Year.Equals(true) )
 					{
 						myFileToWrite += "<h3>Day: " + myObjectivesManagersCollection[i].Date.ToLongDateString() + "</h3>";
 					}
-					else if (isBetween && myObjectivesManagersCollection[i].Day.Equals(false) && myObjectivesManagersCollection[i].Month.Equals(true) && myObjectivesManagersCollection[i].Year.Equals(true) )
+					else if (myObjectivesManagersCollection[i].Day.Equals(false) && myObjectivesManagersCollection[i].Month.Equals(true) && myObjectivesManagersCollection[i].Year.Equals(true) )
 					{
 						myFileToWrite += "<h2>Month: " + myObjectivesManagersCollection[i].Date.Month.ToString() + " " + myObjectivesManagersCollection[i].Date.Year.ToString() + "</h2>";
 					}
-					else if (isBetween && myObjectivesManagersCollection[i].Day.Equals(false) && myObjectivesManagersCollection[i].Month.Equals(false) && myObjectivesManagersCollection[i].Year.Equals(true) )
+					else if (myObjectivesManagersCollection[i].Day.Equals(false) && myObjectivesManagersCollection[i].Month.Equals(false) && myObjectivesManagersCollection[i].Year.Equals(true) )
 					{
 						myFileToWrite += "<h1>Year: " + myObjectivesManagersCollection[i].Date.Year.ToString() + "</h1>";
 					}

@@ -17,8 +17,7 @@ namespace personalplanner
 			ObjectivesManagersCollection ObjectivesManagers_collection;
 			ObjectivesManagers_collection=DBManager.Instance.GetAllObjectivesManagers();
 			for(int i = 0; i < ObjectivesManagers_collection.Count; i ++){
-				// Lifetime groups get their heading whatever isBetween says; the other headings
-				// need the group to fall inside the range.
+				// Groups outside the range are skipped; a lifetime group is always inside it.
 				bool isBetween = Utils.MyDayIsBetween(startDate, endDate, ObjectivesManagers_collection[i].Date, ObjectivesManagers_collection[i].Day,ObjectivesManagers_collection[i].Month, ObjectivesManagers_collection[i].Year);
 				if(!isBetween) continue;
 				html = "<html><head><title> Personal Planner </title></head><body>";
@@ -27,17 +26,17 @@ namespace personalplanner
 					html += "<h1>Lifetime: </h1>";
 				}
 			//If day
-				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(true) ) && (ObjectivesManagers_collection[i].Month.Equals(true) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
+				else if((ObjectivesManagers_collection[i].Day.Equals(true) ) && (ObjectivesManagers_collection[i].Month.Equals(true) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
 					html += "<h3>Day: "+ObjectivesManagers_collection[i].Date.ToLongDateString()+"</h3>";
 				}		
 			//If month
-				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(true) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
+				else if((ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(true) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
 					// The month heading shows the numeric month, not its name, followed by the
 					// year.
 					html += "<h2>Month: "+ObjectivesManagers_collection[i].Date.Month.ToString()+" "+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h2>";		
 				}		
 			//If year
-				else if(isBetween && (ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(false) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
+				else if((ObjectivesManagers_collection[i].Day.Equals(false) ) && (ObjectivesManagers_collection[i].Month.Equals(false) ) && (ObjectivesManagers_collection[i].Year.Equals(true))){
 					html += "<h1>Year: "+ObjectivesManagers_collection[i].Date.Year.ToString()+"</h1>";		
 				}
 				// The objective list is written for every group in the range, including groups
